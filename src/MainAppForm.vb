@@ -1,0 +1,55 @@
+Imports Microsoft.WindowsCE.Forms
+
+Public Class MainAppForm
+
+  Private _AppController As ApplicationController = Nothing
+  Private WithEvents _InputPanel As InputPanel
+  Private _MainWorkspaceOriginalHeight As Integer
+
+#Region "Constructor"
+  Public Sub New(ByVal controller As ApplicationController)
+    MyBase.New()
+
+    'This call is required by the Windows Form Designer.
+    InitializeComponent()
+
+    Me.Text = "CFI Fielder"
+    Me.MainWorkspace.Bounds = Me.ClientRectangle
+    ' The workspace fills the client area minus the status bar, so at design size 268 - 22 = 246.
+    ' This saved height is restored when the keyboard hides.
+    _MainWorkspaceOriginalHeight = Me.MainWorkspace.Height - Me.MainStatusBar.Height
+    Me.MainWorkspace.Height = _MainWorkspaceOriginalHeight
+    _InputPanel = New InputPanel
+
+    _AppController = controller
+
+    _AppController.Add("ShellForm", Me)
+    _AppController.Add("MainWorkspace", Me.MainWorkspace)
+    _AppController.Add("MainAppMenuBar", Me.MainAppMenu)
+    _AppController.Add("LeftMenu", Me.LeftMenuItem)
+    _AppController.Add("RightMenu", Me.RightMenuItem)
+    _AppController.Add("MainStatusBar", Me.MainStatusBar)
+
+
+  End Sub
+#End Region
+
+  Private Sub MainAppForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Dim oSearchPanel As PlotListPanel = New PlotListPanel(_AppController)
+    MainWorkspace.Add(oSearchPanel, DockStyle.Fill)
+    MainWorkspace.ShowInWorkspace(oSearchPanel)
+
+  End Sub
+
+  Private Sub _InputPanel_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _InputPanel.EnabledChanged
+    If Not _InputPanel.Enabled Then
+      Me.MainWorkspace.Height = _MainWorkspaceOriginalHeight
+    Else
+      ' While the on-screen keyboard is up, shrink the workspace to the visible desktop height so
+      ' fields are not hidden under it.
+      Me.MainWorkspace.Height = _InputPanel.VisibleDesktop.Height
+
+    End If
+  End Sub
+
+End Class

@@ -1,0 +1,109 @@
+Imports QUARARA.CFIFielder.ErrorChecking
+
+Partial Public Class Plot
+	Inherits BusinessBase
+
+	Private PlotPlotFolio As PlotFolio = Nothing
+
+	Private _MyFieldCodeLists As New Dictionary(Of String, Dictionary(Of String, String))
+
+	Public ReadOnly Property PlotFolio() As PlotFolio
+		Get
+			Return PlotPlotFolio
+		End Get
+	End Property
+
+#Region " Complex ErrorChecking "
+
+	Protected Overrides Sub AddErrorChecks()
+
+	End Sub
+
+#End Region
+
+#Region " Factory Methods "
+
+	Private Sub New()
+
+	End Sub
+
+	''' <summary>
+	''' Nothing is loaded for a new plot, so the checks run against empty properties.
+	''' </summary>
+	Private Sub New(ByVal plotfolio As PlotFolio, ByVal controller As ApplicationController)
+		'constructor for new plot
+		PlotPlotFolio = plotfolio
+		_MyFieldCodeLists = controller.GetFieldCodeProvider.PlotListCodes
+
+		AddErrorChecks()
+		ErrorCheckRules.CheckRules()
+	End Sub
+
+	Private Sub New(ByVal plotfolio As PlotFolio, ByVal plotfilepath As String, ByVal controller As ApplicationController)
+		'constructor for fetch
+		PlotPlotFolio = plotfolio
+		_MyFieldCodeLists = controller.GetFieldCodeProvider.PlotListCodes
+
+		Fetch(plotfilepath, controller)
+
+		AddErrorChecks()
+		' The checks run only after Fetch, so they see the file's values.
+		ErrorCheckRules.CheckRules()
+	End Sub
+
+	Public Shared Function NewPlot(ByVal plotfolio As PlotFolio, ByVal controller As ApplicationController) As Plot
+		Dim plotItem As Plot = New Plot(plotfolio, controller)
+		Return plotItem
+	End Function
+
+	Public Shared Function GetPlot(ByVal plotfolio As PlotFolio, ByVal plotfilepath As String, ByVal controller As ApplicationController) As Plot
+		Return New Plot(plotfolio, plotfilepath, controller)
+	End Function
+
+	Public Sub Save(ByVal plotfilepath As String, ByVal controller As ApplicationController)
+		If IsDeleted AndAlso Not IsNew Then
+			Delete()
+		ElseIf IsNew AndAlso Not IsDeleted Then
+			Insert()
+		ElseIf Not IsNew AndAlso IsDirty Then
+			Update(plotfilepath, controller)
+		End If
+
+		' The folio reloads the plot from the file into PlotFolio.Plot, replacing this
+		' instance there even though it is still marked clean and old.
+		PlotPlotFolio.RefreshPlot()
+		MarkAsClean()
+		MarkAsOld()
+	End Sub
+
+	Public Sub Remove()
+		MarkForDeletion()
+	End Sub
+
+#End Region
+
+#Region " Data Access "
+
+	Private Sub Fetch(ByVal plotfilepath As String, ByVal controller As ApplicationController)
+		Using db As New PlotDataProvider(plotfilepath)
+			db.FieldList = controller.GetFieldCodeProvider.PlotDataFieldList
+			Dim data As Dictionary(Of String, String) = db.ExecuteLineReader(PlotDataProvider.ReadLineCommandType.RetrievePlot)
+			LoadProperties(data, PropertiesList)
+		End Using
+		' Marked clean and old after loading, so Save writes it only after an edit.
+		MakePropertiesSnapshot()
+		MarkAsClean()
+		MarkAsOld()
+	End Sub
+
+	Private Sub Update(ByVal plotfilepath As String, ByVal controller As ApplicationController)
+		Using db As New PlotDataProvider(plotfilepath)
+			db.FieldList = controller.GetFieldCodeProvider.PlotDataFieldList
+			' Unlike the header, no version field is set before writing plot data.
+			db.ExecuteCommand(PlotDataProvider.CommandType.UpdateFile, PropertiesList)
+		End Using
+	End Sub
+
+#End Region
+
+End Class
