@@ -150,8 +150,8 @@ Public Class ControlColumnBuilder
 		rowstart = 0
 
 		For Each fielddatadef As FieldDataDefinition In _ControlDefinitions.Values
-			' Fields of type None get no label and no row.
-			If Not fielddatadef.ControlDefinition.ControlType = UiSupport.ControlTypes.None Then
+			' Fields of type Ignore get no label and no row.
+			If Not fielddatadef.ControlDefinition.ControlType = ControlType.Ignore Then
 				Dim label As New Label
 
 				label.Height = controlheight
@@ -164,10 +164,10 @@ Public Class ControlColumnBuilder
 
 				Dim ctrl As Control = Nothing
 
-				' Every control type other than None must match one of these cases, or ctrl stays
+				' Every control type other than Ignore must match one of these cases, or ctrl stays
 				' Nothing when its Name is set.
 				Select Case fielddatadef.ControlDefinition.ControlType
-					Case UiSupport.ControlTypes.ComboBox
+					Case ControlType.ComboBox
 						ctrl = New ComboBox()
 						DirectCast(ctrl, ComboBox).DropDownStyle = ComboBoxStyle.DropDownList
 						ctrl.Height = controlheight
@@ -185,7 +185,7 @@ Public Class ControlColumnBuilder
 							rowstart = rowstart + _RowGap + ctrl.Height
 						End If
 
-					Case UiSupport.ControlTypes.SingleLine
+					Case ControlType.TextBox
 						ctrl = New TextBox
 						ctrl.Height = controlheight
 						ctrl.Width = controlwidth
@@ -193,7 +193,7 @@ Public Class ControlColumnBuilder
 						ctrl.Left = (_ColumnGap * 2) + labelwidth
 						rowstart = rowstart + _RowGap + ctrl.Height
 
-					Case UiSupport.ControlTypes.MultiLine
+					Case ControlType.MultiLineTextBox
 						ctrl = New TextBox
 						DirectCast(ctrl, TextBox).Multiline = True
 						DirectCast(ctrl, TextBox).ScrollBars = ScrollBars.Vertical
@@ -207,7 +207,7 @@ Public Class ControlColumnBuilder
 						ctrl.Left = _ColumnGap
 						rowstart = rowstart + controlheight + _RowGap + ctrl.Height
 
-					Case UiSupport.ControlTypes.CheckBox
+					Case ControlType.Label
 						' A Label, not a check box, so LoadControls fills it through Text.
 						ctrl = New Label
 						ctrl.Height = controlheight
@@ -216,7 +216,7 @@ Public Class ControlColumnBuilder
 						ctrl.Left = (_ColumnGap * 2) + labelwidth
 						rowstart = rowstart + _RowGap + ctrl.Height
 
-					Case UiSupport.ControlTypes.DateDisplay
+					Case ControlType.[Date]
 						ctrl = New DateTimePicker
 						DirectCast(ctrl, DateTimePicker).Format = DateTimePickerFormat.Short
 						ctrl.Height = controlheight
@@ -225,7 +225,7 @@ Public Class ControlColumnBuilder
 						ctrl.Left = (_ColumnGap * 2) + labelwidth
 						rowstart = rowstart + _RowGap + ctrl.Height
 
-					Case UiSupport.ControlTypes.NumericUpDown
+					Case ControlType.PercentUpDown
 						ctrl = New NumericUpDown
 						' LoadControls cannot assign a stored value outside 0 to 100.
 						DirectCast(ctrl, NumericUpDown).Minimum = 0
@@ -236,7 +236,7 @@ Public Class ControlColumnBuilder
 						ctrl.Left = (_ColumnGap * 2) + labelwidth
 						rowstart = rowstart + _RowGap + ctrl.Height
 
-					Case UiSupport.ControlTypes.NumericTextBox
+					Case ControlType.NumericText
 						ctrl = New NumericTextBox()
 						ctrl.Height = controlheight
 						ctrl.Width = controlwidth
@@ -251,7 +251,7 @@ Public Class ControlColumnBuilder
 				ctrl.Name = fielddatadef.Name
 				' Anchored right so the width follows the container when it resizes.
 				ctrl.Anchor = ((AnchorStyles.Top Or AnchorStyles.Left) Or AnchorStyles.Right)
-				ctrl.Enabled = Not (fielddatadef.ControlDefinition.Lock = UiSupport.ControlLock.Locked)
+				ctrl.Enabled = Not (fielddatadef.ControlDefinition.Lock = FieldLock.FixedLock)
 
 				container.Controls.Add(ctrl)
 			End If

@@ -1,5 +1,5 @@
 ''' <summary>
-''' How one field is shown: a UiSupport.ControlTypes value, a UiSupport.ControlLock value and the
+''' How one field is shown: a ControlType value, a FieldLock value and the
 ''' label text. It cannot be changed after construction.
 ''' </summary>
 Public Class ControlDefinition

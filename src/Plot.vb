@@ -104,6 +104,16 @@ Partial Public Class Plot
 		End Using
 	End Sub
 
+	Private Sub Delete()
+		Using db As New PlotDataProvider(PlotPlotFolio.PlotFilePath)
+			db.ExecuteDeleteRecord(PropertiesList("GUID"))
+		End Using
+	End Sub
+
+	' A plot file holds exactly one header and one plot record, on its first two lines, so there is nothing to insert.
+	Private Sub Insert()
+	End Sub
+
 #End Region
 
 End Class

@@ -240,6 +240,7 @@ Public Class PlotDetailsEditPresenter
         MyBase.OnMenuItemClicked(sender, e)
         ' No (Button2) is the default, so an accidental Enter keeps the edits.
         If MessageBox.Show("Cancel changes since last save?", "Cancel Changes", MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
+            _Folio.RefreshPlot()
             UpdateView()
         End If
     End Sub

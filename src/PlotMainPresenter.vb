@@ -52,16 +52,16 @@ Public Class PlotMainPresenter
         MyBase.New(id, controller, view)
         _View = view
 
+        ' Using ends the busy status even if loading throws.
+        Using New StatusBusy("Retrieving plot data...", AppController)
+            _PlotFolio = PlotFolio.GetPlotFolio(plotfilepath, controller)
+        End Using
+
         ' These four sites are removed again in OnPanelRemoved, so keep both lists in step.
         AppController.UISites.Add("PlotMainPanelLabel", view.PanelTitleLabel)
         AppController.UISites.Add("UnsavedLabel", view.UnsavedLabel)
         AppController.UISites.Add("Save", New MenuItem)
         AppController.UISites.Add("Cancel", New MenuItem)
-
-        ' Using ends the busy status even if loading throws.
-        Using New StatusBusy("Retrieving plot data...", AppController)
-            _PlotFolio = PlotFolio.GetPlotFolio(plotfilepath, controller)
-        End Using
 
         ' For a PLOT property of 12 the title reads "Plot 12:".
         view.PanelTitleLabel.Text = String.Format(PLOT_HEADER_FORMAT, _PlotFolio.Header.GetProperty("PLOT"))
@@ -142,27 +142,27 @@ Public Class PlotMainPresenter
         Dim mainpanel As PlotMainPanel = CType(View, PlotMainPanel)
 
         ' Pages are added in this order, one for each installed module only.
-        If AppController.AppModules.ContainsKey(Modules.PLOTSUMMARY) Then
+        If AppController.AppModules.ContainsKey(RecordType.PlotHeader) Then
             _plotSummaryView = New PlotSummaryPanel(AppController, _PlotFolio)
             mainpanel.PlotMainWorkSpace.Add(_plotSummaryView, DockStyle.Fill)
         End If
 
-        If AppController.AppModules.ContainsKey(Modules.PLOTDETAILS) Then
+        If AppController.AppModules.ContainsKey(RecordType.PlotMeasurement) Then
             _plotDetailsView = New PlotDetailsPanel(AppController, _PlotFolio)
             mainpanel.PlotMainWorkSpace.Add(_plotDetailsView, DockStyle.Fill)
         End If
 
-        If AppController.AppModules.ContainsKey(Modules.PLOTTREES) Then
+        If AppController.AppModules.ContainsKey(RecordType.Tree) Then
             _plotTreesView = New PlotTreesPanel(AppController, _PlotFolio)
             mainpanel.PlotMainWorkSpace.Add(_plotTreesView, DockStyle.Fill)
         End If
 
-        If AppController.AppModules.ContainsKey(Modules.PLOTREGEN) Then
+        If AppController.AppModules.ContainsKey(RecordType.Regen) Then
             _plotRegenView = New PlotRegenPanel(AppController, _PlotFolio)
             mainpanel.PlotMainWorkSpace.Add(_plotRegenView, DockStyle.Fill)
         End If
 
-        If AppController.AppModules.ContainsKey(Modules.PLOTFUELS) Then
+        If AppController.AppModules.ContainsKey(RecordType.Fuel) Then
             _plotFuelsView = New PlotFuelsPanel(AppController, _PlotFolio)
             mainpanel.PlotMainWorkSpace.Add(_plotFuelsView, DockStyle.Fill)
         End If

@@ -114,8 +114,9 @@ Public Class PlotSummaryEditPresenter
     Protected Overrides Sub OnCancelMenuItemClicked(ByVal sender As Object, ByVal e As EventArgs)
         MyBase.OnMenuItemClicked(sender, e)
         If MessageBox.Show("Cancel changes since last save?", "Cancel Changes", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
-            ' Reloading the header from the folio is what drops the unsaved edits. The default
+            ' Rereading the header from the file is what drops the unsaved edits. The default
             ' answer is No.
+            _Folio.RefreshHeader()
             UpdateView()
         End If
     End Sub

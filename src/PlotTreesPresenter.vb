@@ -413,9 +413,9 @@ Public Class PlotTreesPresenter
             treedesc = CType(_View.TreeListView.Items(index).Tag, PlotTreesItem).ListDescription
         ElseIf Not workspace.CurrentPanel Is Nothing Then
             treekey = CType(workspace.CurrentPanel, TreeEditPanel).Tree.GetProperty("GUID")
-            ' Drops the first six characters of the active tree label; the label must be at least
-            ' six characters long or String.Remove throws.
-            treedesc = _View.ActiveTreeLabel.Text.Remove(0, 6)
+            ' Drops "Tree " (five characters) from the active tree label; the label must be at
+            ' least five characters long or String.Remove throws.
+            treedesc = _View.ActiveTreeLabel.Text.Remove(0, 5)
         Else
             Exit Sub
         End If

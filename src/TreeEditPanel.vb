@@ -349,7 +349,7 @@ Public Class TreeEditPresenter
     Protected Overrides Sub SetControlEventHandlers()
         MyBase.SetControlEventHandlers()
         ' Only top-level controls named exactly "TAPER" get the status bar handlers.
-        For Each ctl As Control In View.Controls
+        For Each ctl As Control In _View.Controls
             If ctl.Name.Equals("TAPER") Then
                 AddHandler ctl.GotFocus, AddressOf OnTaperTextBox_GotFocus
                 AddHandler ctl.LostFocus, AddressOf OnTaperTextBox_LostFocus
@@ -362,7 +362,7 @@ Public Class TreeEditPresenter
     ''' </summary>
     Protected Overrides Sub RemoveControlEventHandlers()
         MyBase.RemoveControlEventHandlers()
-        For Each ctl As Control In View.Controls
+        For Each ctl As Control In _View.Controls
             If ctl.Name.Equals("TAPER") Then
                 RemoveHandler ctl.GotFocus, AddressOf OnTaperTextBox_GotFocus
                 RemoveHandler ctl.LostFocus, AddressOf OnTaperTextBox_LostFocus
