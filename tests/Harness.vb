@@ -90,16 +90,16 @@ Public Module Harness
         End Get
     End Property
 
-    ''' <summary>Chooses the file in the plot list with Enter, as a user does.</summary>
+    ''' <summary>Chooses the file in the plot list with Enter, as a user does, the list having just got the focus.</summary>
     Public Sub ChoosePlot(ByVal name As String)
-        PlotList.Focus()
-        Application.DoEvents()
+        Raise(PlotList, "OnGotFocus", EventArgs.Empty)
         PlotList.SelectedItem = name & ".cfi"
-        Press(PlotList, Keys.Enter)
+        Raise(PlotList, "OnKeyDown", New KeyEventArgs(Keys.Enter))
     End Sub
 
-    Public Sub Press(ByVal ctrl As Control, ByVal key As Keys)
-        ctrl.GetType().GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctrl, {New KeyEventArgs(key)})
+    ''' <summary>Raises a control's event through its protected On method, as the user's input does.</summary>
+    Public Sub Raise(ByVal ctrl As Control, ByVal method As String, ByVal e As EventArgs)
+        ctrl.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ctrl, {e})
         Application.DoEvents()
     End Sub
 
@@ -131,6 +131,13 @@ Public Module Harness
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Chooses the list entry as a user does, by activating it.</summary>
+    Public Sub Activate(ByVal list As ListView, ByVal index As Integer)
+        list.SelectedIndices.Clear()
+        list.Items(index).Selected = True
+        Raise(list, "OnItemActivate", EventArgs.Empty)
+    End Sub
+
     Public Function FindControl(ByVal parent As Control, ByVal name As String) As Control
         Return parent.Controls.Find(name, True)(0)
     End Function
@@ -141,25 +148,29 @@ Public Module Harness
     ''' </summary>
     Public Function Answering(ByVal button As String, ByVal action As Action) As List(Of String)
         Dim seen As New List(Of String)
+        WhileOpen(action, Function(f)
+                              Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                              Dim b = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = button)
+                              If text Is Nothing OrElse b Is Nothing Then Return False
+                              seen.Add(f.Text & ": " & CStr(text.GetValue(f)))
+                              b.PerformClick()
+                              Return True
+                          End Function)
+        Return seen
+    End Function
+
+    ''' <summary>Runs the action, handing each modal form it opens to the handler until the handler takes one.</summary>
+    Public Sub WhileOpen(ByVal action As Action, ByVal handler As Func(Of Form, Boolean))
         Using timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms
-                                           Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                           If text Is Nothing Then Continue For
-                                           For Each b As Button In f.Controls.OfType(Of Button)()
-                                               If b.Text.Replace("&", "") = button Then
-                                                   seen.Add(f.Text & ": " & CStr(text.GetValue(f)))
-                                                   b.PerformClick()
-                                                   Exit Sub
-                                               End If
-                                           Next
+                                       For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+                                           If f.Modal AndAlso handler(f) Then Exit Sub
                                        Next
                                    End Sub
             timer.Start()
             action()
             Application.DoEvents()
         End Using
-        Return seen
-    End Function
+    End Sub
 
 End Module
