@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports Microsoft.WindowsCE.Forms
-
 ''' <summary>
 ''' Starts the program once per test process, as ShellApplication.Run does, and drives it as a
 ''' user would: plot files written by the tests, chosen in the plot list, message boxes answered.

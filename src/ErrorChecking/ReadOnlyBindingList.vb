@@ -1,5 +1,3 @@
-Imports System.ComponentModel
-
 Namespace ErrorChecking
 
     ''' <summary>
@@ -7,7 +5,7 @@ Namespace ErrorChecking
     ''' list sets it False around its own changes, then True again.
     ''' </summary>
     Public Class ReadOnlyBindingList(Of T)
-        Inherits BindingList(Of T)
+        Inherits ComponentModel.BindingList(Of T)
 
         Protected Property IsReadOnly() As Boolean = True
 
