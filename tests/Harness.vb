@@ -100,10 +100,10 @@ Public Module Harness
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Writes and opens a plot, returning its main panel.</summary>
+    ''' <summary>Writes and opens a plot, which must open without a message, returning its main panel.</summary>
     Public Function OpenPlot(ByVal name As String, ByVal ParamArray lines() As String) As PlotMainPanel
         WritePlot(name, lines)
-        ChoosePlot(name)
+        Assert.Empty(Answering("OK", Sub() ChoosePlot(name)))
         Return MainPanel
     End Function
 
