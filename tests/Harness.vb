@@ -123,7 +123,9 @@ Public Module Harness
         Return Nothing
     End Function
 
+    ''' <summary>Clicks a menu item, which a user can do only while it is enabled.</summary>
     Public Sub Click(ByVal text As String)
+        Assert.True(MenuItem(text).Enabled, text & " is disabled")
         MenuItem(text).PerformClick()
         Application.DoEvents()
     End Sub

@@ -92,7 +92,9 @@ Public Class PlotPageTests
 
     <Fact>
     Public Sub FuelsSaveAndCancelShowTheirMessages()
-        OpenPage("Fuels")
+        ' Fuels leaves Save and Cancel as the page before it set them: an edit there enables them.
+        FindControl(OpenPage("Plot"), "REMARKS").Text = "Windthrow"
+        Click("Fuels")
         Assert.Equal({"Fuels Menus: Save menu item selected"}, Answering("OK", Sub() Click("Save")))
         Assert.Equal({"Fuels Menus: Cancel menu item selected"}, Answering("OK", Sub() Click("Cancel")))
     End Sub
