@@ -14,39 +14,23 @@ Public Class PlotPageTests
         Return panel
     End Function
 
-    <Fact>
-    Public Sub PlotPageSaveWritesTheHeaderAndCancelBringsItBack()
-        Dim panel = OpenPage("Plot")
-        Dim remarks = FindControl(panel, "REMARKS")
-        remarks.Text = "Windthrow"
+    <Theory>
+    <InlineData("Plot", "REMARKS", "Windthrow", 0, "0,{H},12,6/15/2010,1,Windthrow,2.0")>
+    <InlineData("Plot Measurements", "NOTES", "Old road", 1, "1,{P},35,180,2,Old road")>
+    Public Sub SaveWritesThePageAndCancelBringsTheStoredValueBack(ByVal page As String, ByVal field As String, ByVal value As String, ByVal line As Integer, ByVal saved As String)
+        Dim panel = OpenPage(page)
+        Dim ctrl = FindControl(panel, field)
+        ctrl.Text = value
         Assert.True(panel.UnsavedLabel.Visible)
         Click("Save")
-        Assert.Equal("0,{H},12,6/15/2010,1,Windthrow,2.0", File.ReadAllLines(WorkCopy(Plot))(0))
+        Assert.Equal(saved, File.ReadAllLines(WorkCopy(Plot))(line))
         Assert.False(panel.UnsavedLabel.Visible)
 
         Dim stored = File.ReadAllText(WorkCopy(Plot))
-        remarks.Text = "Dropped"
+        ctrl.Text = "Dropped"
         Answering("Yes", Sub() Click("Cancel"))
-        Assert.Equal("Windthrow", remarks.Text)
+        Assert.Equal(value, ctrl.Text)
         Assert.False(panel.UnsavedLabel.Visible)
-        Click("Close Plot")
-        Assert.Equal(stored, File.ReadAllText(WorkCopy(Plot)))
-    End Sub
-
-    <Fact>
-    Public Sub PlotMeasurementsSaveWritesThePlotRecordAndCancelBringsItBack()
-        Dim panel = OpenPage("Plot Measurements")
-        Dim notes = FindControl(panel, "NOTES")
-        notes.Text = "Old road"
-        Assert.True(panel.UnsavedLabel.Visible)
-        Click("Save")
-        Assert.Equal("1,{P},35,180,2,Old road", File.ReadAllLines(WorkCopy(Plot))(1))
-        Assert.False(panel.UnsavedLabel.Visible)
-
-        Dim stored = File.ReadAllText(WorkCopy(Plot))
-        notes.Text = "Dropped"
-        Answering("Yes", Sub() Click("Cancel"))
-        Assert.Equal("Old road", notes.Text)
         Click("Close Plot")
         Assert.Equal(stored, File.ReadAllText(WorkCopy(Plot)))
     End Sub
