@@ -46,8 +46,8 @@ Public Module Harness
     End Function
 
     ''' <summary>One line of FieldCodes.txt in its fixed columns.</summary>
-    Public Function CodeLine(ByVal type As Integer, ByVal number As Integer, ByVal name As String, Optional ByVal code As String = "", Optional ByVal control As Integer = 1) As String
-        Return type.ToString & Space(5) & number.ToString.PadLeft(4) & code.PadRight(6) & Space(2) & code.PadRight(33) & name.PadRight(10) & control.ToString.PadLeft(4) & "   0"
+    Public Function CodeLine(ByVal type As Integer, ByVal number As Integer, ByVal name As String, Optional ByVal code As String = "") As String
+        Return type.ToString & Space(5) & number.ToString.PadLeft(4) & code.PadRight(6) & Space(2) & code.PadRight(33) & name.PadRight(10) & "   1   0"
     End Function
 
     ''' <summary>Writes a plot file and drops any working or finished copy left from an earlier test.</summary>
