@@ -181,63 +181,65 @@ Public Class PanelPresenterBase
 			ByVal databoject As BusinessBase)
 
 		' While this is True, UpdateListControl and UpdateValueControl ignore the change events
-		' raised by assigning values. Any load failure is rethrown as PanelPresenterException and
-		' leaves it True.
+		' raised by assigning values. Any load failure is rethrown as PanelPresenterException, and
+		' the flag is cleared on every path.
 		_Loading = True
 
-		' Only direct children of the view are visited. Controls without a matching property are
-		' left unchanged.
-		For Each ctrl As Control In DirectCast(Me.View, Control).Controls
-			If databoject.PropertiesList.ContainsKey(ctrl.Name) Then
-				If TypeOf ctrl Is DateTimePicker Then
-					Try
-						DirectCast(ctrl, DateTimePicker).Value = CDate(databoject.GetProperty(ctrl.Name))
-					Catch ex As Exception
-						Throw New PanelPresenterException(String.Format("Error loading {0}.", ctrl.Name), ex)
-					End Try
-				ElseIf TypeOf ctrl Is ComboBox OrElse TypeOf ctrl Is ListBox Then
-					Dim bindingitems As ArrayList = New ArrayList()
-
-					Try
-						' The codes for a list map key to display text, so each item is a
-						' key/value pair. A control name with no entry throws and is wrapped.
-						bindingitems.AddRange(listcodes.Item(ctrl.Name))
-						DirectCast(ctrl, ListControl).DataSource = bindingitems
-						DirectCast(ctrl, ListControl).DisplayMember = "Value"
-						DirectCast(ctrl, ListControl).ValueMember = "Key"
-						DirectCast(ctrl, ListControl).SelectedValue = databoject.GetProperty(ctrl.Name)
-					Catch ex As Exception
-						Throw New PanelPresenterException(String.Format("Error loading codes for {0}.", ctrl.Name), ex)
-					End Try
-				ElseIf TypeOf ctrl Is NumericUpDown Then
-					' Empty text loads as 0. Otherwise CInt rounds half to even, so "12.5" gives
-					' 12 and "13.5" gives 14.
-					If String.IsNullOrEmpty(databoject.GetProperty(ctrl.Name)) Then
+		Try
+			' Only direct children of the view are visited. Controls without a matching property are
+			' left unchanged.
+			For Each ctrl As Control In DirectCast(Me.View, Control).Controls
+				If databoject.PropertiesList.ContainsKey(ctrl.Name) Then
+					If TypeOf ctrl Is DateTimePicker Then
 						Try
-							DirectCast(ctrl, NumericUpDown).Value = 0
+							DirectCast(ctrl, DateTimePicker).Value = CDate(databoject.GetProperty(ctrl.Name))
 						Catch ex As Exception
 							Throw New PanelPresenterException(String.Format("Error loading {0}.", ctrl.Name), ex)
 						End Try
+					ElseIf TypeOf ctrl Is ComboBox OrElse TypeOf ctrl Is ListBox Then
+						Dim bindingitems As ArrayList = New ArrayList()
+
+						Try
+							' The codes for a list map key to display text, so each item is a
+							' key/value pair. A control name with no entry throws and is wrapped.
+							bindingitems.AddRange(listcodes.Item(ctrl.Name))
+							DirectCast(ctrl, ListControl).DataSource = bindingitems
+							DirectCast(ctrl, ListControl).DisplayMember = "Value"
+							DirectCast(ctrl, ListControl).ValueMember = "Key"
+							DirectCast(ctrl, ListControl).SelectedValue = databoject.GetProperty(ctrl.Name)
+						Catch ex As Exception
+							Throw New PanelPresenterException(String.Format("Error loading codes for {0}.", ctrl.Name), ex)
+						End Try
+					ElseIf TypeOf ctrl Is NumericUpDown Then
+						' Empty text loads as 0. Otherwise CInt rounds half to even, so "12.5" gives
+						' 12 and "13.5" gives 14.
+						If String.IsNullOrEmpty(databoject.GetProperty(ctrl.Name)) Then
+							Try
+								DirectCast(ctrl, NumericUpDown).Value = 0
+							Catch ex As Exception
+								Throw New PanelPresenterException(String.Format("Error loading {0}.", ctrl.Name), ex)
+							End Try
+						Else
+							Try
+								DirectCast(ctrl, NumericUpDown).Value = CInt(databoject.GetProperty(ctrl.Name))
+							Catch ex As Exception
+								Throw New PanelPresenterException(String.Format("Error loading {0}.", ctrl.Name), ex)
+							End Try
+						End If
 					Else
 						Try
-							DirectCast(ctrl, NumericUpDown).Value = CInt(databoject.GetProperty(ctrl.Name))
+							ctrl.Text = databoject.GetProperty(ctrl.Name)
 						Catch ex As Exception
 							Throw New PanelPresenterException(String.Format("Error loading {0}.", ctrl.Name), ex)
 						End Try
 					End If
-				Else
-					Try
-						ctrl.Text = databoject.GetProperty(ctrl.Name)
-					Catch ex As Exception
-						Throw New PanelPresenterException(String.Format("Error loading {0}.", ctrl.Name), ex)
-					End Try
+					' Colours each control from the object's broken checks as it is loaded.
+					DisplayErrors(databoject, ctrl)
 				End If
-				' Colours each control from the object's broken checks as it is loaded.
-				DisplayErrors(databoject, ctrl)
-			End If
-		Next ctrl
-
-		_Loading = False
+			Next ctrl
+		Finally
+			_Loading = False
+		End Try
 	End Sub
 
 	Protected Overridable Sub SetControlEventHandlers()
@@ -472,6 +474,7 @@ Public Class PanelPresenterBase
 			Case "About..."
 				Dim dlgAbout As New AboutDialog
 				dlgAbout.ShowDialog()
+				dlgAbout.Dispose()
 
 		End Select
 

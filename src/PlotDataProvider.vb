@@ -317,6 +317,8 @@ Public Class PlotDataProvider : Implements IDisposable
         IO.File.Delete(Me._PlotDataFilePath)
         IO.File.Copy(tempfilename, Me._PlotDataFilePath)
         IO.File.Delete(tempfilename)
+        ' Reloaded so the records and index in memory hold the new line in its written place.
+        Me.Open(Me._PlotDataFilePath)
     End Sub
 
     Private Sub UpdateRecord(ByVal recorddata As Dictionary(Of String, String))

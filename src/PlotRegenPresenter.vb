@@ -299,15 +299,17 @@ Public Class PlotRegenPresenter
 
         Using New StatusBusy("Deleting regen...", AppController)
             If MessageBox.Show(String.Format("Delete regen {0}?", description), "Delete Regen", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
-                ' Deletion goes through the edit panel named by the key, so the regen must be open
-                ' in the workspace.
-                Dim editPanel As RegenEditPanel = CType(regenEditWorkSpace.GetPanelByName(regenkey), RegenEditPanel)
-                regenEditWorkSpace.Remove(editPanel)
-                ' Unhooked so the discarded panel keeps no reference back to this presenter.
-                RemoveHandler editPanel.SavedRegen, AddressOf OnRegenSaved
+                ' The regen is read by its key, and its edit panel, if open, is closed first.
+                Dim regenItem As Regen = _PlotFolio.GetRegenItem(regenkey)
+                If regenEditWorkSpace.ContainsByName(regenkey) Then
+                    Dim editPanel As RegenEditPanel = CType(regenEditWorkSpace.GetPanelByName(regenkey), RegenEditPanel)
+                    regenEditWorkSpace.Remove(editPanel)
+                    ' Unhooked so the discarded panel keeps no reference back to this presenter.
+                    RemoveHandler editPanel.SavedRegen, AddressOf OnRegenSaved
+                End If
                 ' Remove followed by Save writes the deletion to the plot file.
-                editPanel.Regen.Remove()
-                editPanel.Regen.Save(_PlotFolio.PlotFilePath, AppController)
+                regenItem.Remove()
+                regenItem.Save(_PlotFolio.PlotFilePath, AppController)
                 _RegenListData = _PlotFolio.RegenList
                 ' If another edit panel becomes current, the tab follows its DBH. Otherwise the
                 ' current tab is redrawn from the refreshed list.

@@ -429,17 +429,20 @@ Public Class PlotTreesPresenter
                                MessageBoxIcon.Warning, _
                                MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
 
-                ' Close the tree editing panel
-                tep = CType(workspace.GetPanelByName(treekey), TreeEditPanel)
-                workspace.Remove(tep)
-                ' Detached so the closed panel no longer triggers a reload of this list.
-                RemoveHandler tep.SavedTree, AddressOf Me.OnTreeSaved
+                ' Read the tree by its key, and close its editing panel if one is open
+                Dim tree As Tree = _PlotFolio.GetTree(treekey)
+                If workspace.ContainsByName(treekey) Then
+                    tep = CType(workspace.GetPanelByName(treekey), TreeEditPanel)
+                    workspace.Remove(tep)
+                    ' Detached so the closed panel no longer triggers a reload of this list.
+                    RemoveHandler tep.SavedTree, AddressOf Me.OnTreeSaved
+                End If
 
                 ' Set Removed property and save the file
-                tep.Tree.Remove()
-                ' The tree is kept in the file with its removed flag set, then the list is read
+                tree.Remove()
+                ' Saving a removed tree deletes its line from the file, then the list is read
                 ' again from the folio.
-                tep.Tree.Save(_PlotFolio.PlotFilePath, AppController)
+                tree.Save(_PlotFolio.PlotFilePath, AppController)
 
                 ' Refresh the in-memory tree item list 
                 _TreeList = _PlotFolio.TreeList

@@ -253,14 +253,14 @@ Public Class Tree
 
     ''' <summary>
     ''' Walks TreeList in order. A plain number sets the running value directly. A placeholder
-    ''' sets it only when it compares greater as text, so "&lt;9&gt;" ranks above "&lt;10&gt;".
+    ''' sets it only when its number is greater, so "&lt;10&gt;" ranks above "&lt;9&gt;".
     ''' For example, ["7", "&lt;3&gt;"] gives "8", and an empty list gives "1".
     ''' </summary>
     Private Function NextDefaultNumber() As String
         Dim _next As String = "0"
         For Each treeRecord In TreePlotFolio.TreeList
             If treeRecord.TreeNumber.Contains("<") AndAlso treeRecord.TreeNumber.Contains(">") Then
-                If treeRecord.TreeNumber.CompareTo(String.Format(DEFAULT_TREE_NUMBER_PATTERN, _next)) > 0 Then
+                If Val(treeRecord.TreeNumber.Substring(1, treeRecord.TreeNumber.Length - 2)) > Val(_next) Then
                     _next = treeRecord.TreeNumber.Substring(1, treeRecord.TreeNumber.Length - 2)
                 End If
             Else

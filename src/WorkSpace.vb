@@ -49,8 +49,11 @@ Public Class WorkSpace
 
         'remove from dictionary
         _NameDictionary.Remove(item.ID)
-        'notify removal
-        item.OnPanelDeactivated()
+        'notify removal; only the current panel is active
+        If item Is _CurrentPanel Then
+            item.OnPanelDeactivated()
+            _CurrentPanel = Nothing
+        End If
         ' Deactivation and removal are raised before the control leaves the collection, so panels
         ' can still release shared resources such as menu handlers.
         item.OnPanelRemoved()
@@ -63,8 +66,8 @@ Public Class WorkSpace
         'This condition should only exist if the last panel in the workspace is removed,
         'which should never happen in this implementation for now
         If Me.Controls.Count > 0 Then
-            'start at the end with the last-focused panel
-            index = Me.Controls.Count - 1
+            'start at the front with the last-focused panel, which BringToFront put at index 0
+            index = 0
             newItem = CType(Me.Controls.Item(index), IWorkPanel)
         Else
             'set current panel to empty state
@@ -89,10 +92,12 @@ Public Class WorkSpace
         For Each w In Me.Controls
             'raise panel removed event
             w.OnPanelRemoved()
+            RemoveHandler w.PanelActivated, AddressOf Me.OnShowPanel
         Next
 
         'now remove all controls
         Me.Controls.Clear()
+        _NameDictionary.Clear()
         'set current panel to empty state
         _CurrentPanel = Nothing
     End Sub

@@ -63,4 +63,16 @@ Public Class RegenTests
         Assert.DoesNotContain(guid, Listed)
     End Sub
 
+    <Fact>
+    Public Sub RemovingARegenChosenOnlyInTheListDeletesIt()
+        _Regen.SeedlingsButton.PerformClick()
+        Activate(_Regen.RegenListView, 0)
+        _Regen.RegenListView.SelectedIndices.Clear()
+        _Regen.RegenListView.Items(1).Selected = True
+        Dim seen = Answering("Yes", Sub() _Regen.RemoveRegenButton.PerformClick())
+        Assert.Equal({"Delete Regen: Delete regen -Western redcedar?"}, seen)
+        Assert.DoesNotContain(Lines, Function(l) l.Contains("{R-3}"))
+        Assert.Equal({"{R-1}"}, Listed)
+    End Sub
+
 End Class

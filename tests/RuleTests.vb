@@ -89,4 +89,23 @@ Public Class RuleTests
         Assert.Equal(message, ex.Message)
     End Sub
 
+    <Fact>
+    Public Sub TreesInsertedThroughOneProviderAreAllWritten()
+        Dim path = WritePlot("P52", Header, PlotLine, "3,{R-1},DF,0")
+        Using db As New PlotDataProvider(path)
+            db.FieldList = Controller.GetFieldCodeProvider().TreeDataFieldList
+            For Each guid In {"{T-1}", "{T-2}"}
+                db.ExecuteCommand(PlotDataProvider.CommandType.CreateTree, db.FieldList.Values.ToDictionary(Function(f) f.Name, Function(f) If(f.Name = "GUID", guid, "")))
+            Next
+        End Using
+        Assert.Equal({Header, PlotLine, "2,{T-1},,,,,,,", "2,{T-2},,,,,,,", "3,{R-1},DF,0"}, File.ReadAllLines(path))
+    End Sub
+
+    <Fact>
+    Public Sub GreaterThanValueFindsAnUnsetFieldNotGreater()
+        Dim e As New ErrorChecking.GreaterThanValueRuleArgs("DBH", New Dictionary(Of String, String) From {{"DBH", Nothing}}, "5")
+        Assert.False(ErrorChecking.GreaterThanValue(Nothing, e))
+        Assert.Equal("DBH not greater than 5", e.Description)
+    End Sub
+
 End Class

@@ -85,6 +85,30 @@ Public Class TreeTests
     End Sub
 
     <Fact>
+    Public Sub RemovingATreeChosenOnlyInTheListDeletesItAndKeepsTheOpenTree()
+        Dim opened = OpenTree(0)
+        _Trees.TreeListView.SelectedIndices.Clear()
+        _Trees.TreeListView.Items(1).Selected = True
+        Dim seen = Answering("Yes", Sub() _Trees.RemoveTreeButton.PerformClick())
+        Assert.Equal({"Delete Tree: Delete tree 2 - 2010?"}, seen)
+        Assert.DoesNotContain(File.ReadAllLines(WorkCopy(Plot)), Function(l) l.Contains("{T-3}"))
+        Assert.Equal({"1 - 2010"}, Listed)
+        Assert.Same(opened, _Trees.TreeEditWorkSpace.CurrentPanel)
+    End Sub
+
+    <Fact>
+    Public Sub ClosingATreeShowsTheTreeShownBeforeIt()
+        OpenTree(0)
+        OpenTree(1)
+        _Trees.AddTreeButton.PerformClick()
+        Dim added = _Trees.TreeEditWorkSpace.CurrentPanel
+        OpenTree(0)
+        _Trees.CloseTreeEditPanelButton.PerformClick()
+        Assert.Same(added, _Trees.TreeEditWorkSpace.CurrentPanel)
+        Assert.Equal("Tree <3> - 2010", _Trees.ActiveTreeLabel.Text)
+    End Sub
+
+    <Fact>
     Public Sub ClosingAChangedTreeAsksToSaveAndYesSaves()
         Dim tree = OpenTree(0)
         FindControl(tree, "DBH").Text = "23"

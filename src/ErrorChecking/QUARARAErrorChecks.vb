@@ -446,7 +446,8 @@ Namespace ErrorChecking
         ''' Returns True when the field's value is greater than CheckValue, and sets a description
         ''' for both outcomes. If the value is numeric, CheckValue must be integer text for CInt.
         ''' Both are rounded, so "5.4" is not greater than "5". Non-numeric values use a
-        ''' culture-aware string comparison, under which "b" is greater than "a".
+        ''' culture-aware string comparison, under which "b" is greater than "a" and an unset value
+        ''' is never greater.
         ''' </summary>
         Public Function GreaterThanValue(target As Object, e As ErrorCheckArgs) As Boolean
             Dim args As GreaterThanValueRuleArgs = CType(e, GreaterThanValueRuleArgs)
@@ -460,7 +461,7 @@ Namespace ErrorChecking
                 ComparisonResult = CInt(Value).CompareTo(CInt(checkvalue))
             Else
                 'string comparison
-                ComparisonResult = Value.CompareTo(checkvalue)
+                ComparisonResult = String.Compare(Value, checkvalue)
             End If
 
             If ComparisonResult > 0 Then
