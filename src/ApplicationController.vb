@@ -82,7 +82,7 @@ Public Class ApplicationController
 
   Public Function GetFieldCodeProvider() As FieldCodeProvider
     ' Throws if "FieldCodes" was never added or is not a FieldCodeProvider.
-    Return CType(_Items.Item("FieldCodes"), FieldCodeProvider)
+    Return CType(_Items.Item(Constants.AppInfoItems.FieldCodes), FieldCodeProvider)
   End Function
 #Region "Factory Methods"
   ''' <summary>

@@ -127,7 +127,7 @@ Public Class FieldCodeProvider
 
     Private Sub ReadCodes()
         ' This is a root-relative path with no drive letter, as Windows CE devices use.
-        Dim filePath As String = "\Program Files\CFIFielder\FieldCodes.txt"
+        Dim filePath As String = AppInfo.AppFilePath & AppInfo.FieldCodeFile
         Dim Reader As FileStream = Nothing
         Dim inLine As String = String.Empty
 
@@ -272,14 +272,14 @@ Public Class FieldCodeProvider
         ' exactly, case included.
         For Each method In _TreeDataFieldList.Values
             Dim ltTrack As String = method.Name
-            If ltTrack.Equals("HISTORY") Then
+            If ltTrack.Equals(Constants.TreeFieldNameConstants.TreeHistory) Then
                 ' Each method sets its own bit (HISTORY 1, CLASS 2, STATUS 4), so the sum
                 ' tells which combination is present. For example, HISTORY and STATUS give 1
                 ' Or 4 = 5.
                 bitSumTreeTrackField = bitSumTreeTrackField Or CByte(1)
-            ElseIf ltTrack.Equals("CLASS") Then
+            ElseIf ltTrack.Equals(Constants.TreeFieldNameConstants.TreeClass) Then
                 bitSumTreeTrackField = bitSumTreeTrackField Or CByte(2)
-            ElseIf ltTrack.Equals("STATUS") Then
+            ElseIf ltTrack.Equals(Constants.TreeFieldNameConstants.TreeStatus) Then
                 bitSumTreeTrackField = bitSumTreeTrackField Or CByte(4)
             End If
         Next

@@ -13,7 +13,7 @@ Public Class MainAppForm
     'This call is required by the Windows Form Designer.
     InitializeComponent()
 
-    Me.Text = "CFI Fielder"
+    Me.Text = AppInfo.Title
     Me.MainWorkspace.Bounds = Me.ClientRectangle
     ' The workspace fills the client area minus the status bar, so at design size 268 - 22 = 246.
     ' This saved height is restored when the keyboard hides.
@@ -23,12 +23,12 @@ Public Class MainAppForm
 
     _AppController = controller
 
-    _AppController.Add("ShellForm", Me)
-    _AppController.Add("MainWorkspace", Me.MainWorkspace)
-    _AppController.Add("MainAppMenuBar", Me.MainAppMenu)
-    _AppController.Add("LeftMenu", Me.LeftMenuItem)
-    _AppController.Add("RightMenu", Me.RightMenuItem)
-    _AppController.Add("MainStatusBar", Me.MainStatusBar)
+    _AppController.Add(Constants.AppFormItems.ShellForm, Me)
+    _AppController.Add(Constants.WorkspaceItems.MainWorkspace, Me.MainWorkspace)
+    _AppController.Add(Constants.UISiteItems.MainAppMenuBar, Me.MainAppMenu)
+    _AppController.Add(Constants.AppMenuItems.LeftMenu, Me.LeftMenuItem)
+    _AppController.Add(Constants.AppMenuItems.RightMenu, Me.RightMenuItem)
+    _AppController.Add(Constants.UISiteItems.MainStatusBar, Me.MainStatusBar)
 
 
   End Sub

@@ -29,8 +29,8 @@ Public Class PanelPresenterBase
 	''' These texts are both the UI site names that are looked up and the menu captions.
 	''' RemovePanelDataMenus finds items by caption, so both uses must stay equal.
 	''' </summary>
-	Private Const SaveMenuTitle As String = "Save"
-	Private Const CancelMenuTitle As String = "Cancel"
+	Private Const SaveMenuTitle As String = Constants.AppMenuItems.SaveMenuItem
+	Private Const CancelMenuTitle As String = Constants.AppMenuItems.CancelMenuItem
 #End Region
 
 #Region "  Fields  "
@@ -154,7 +154,7 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Sub SetMainPanelTitle()
-		Dim plotmainpanellabel As Label = CType(Me.AppController.GetUISiteByName("PlotMainPanelLabel"), Label)
+		Dim plotmainpanellabel As Label = CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.PlotMainPanelLabel), Label)
 
 		' Appends the title once, with the same leading space that ResetMainPanelTitle removes.
 		' For example, "Plot 12" becomes "Plot 12 Trees".
@@ -164,7 +164,7 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Sub ResetMainPanelTitle()
-		Dim plotmainpanellabel As Label = CType(Me.AppController.GetUISiteByName("PlotMainPanelLabel"), Label)
+		Dim plotmainpanellabel As Label = CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.PlotMainPanelLabel), Label)
 
 		plotmainpanellabel.Text = plotmainpanellabel.Text.Replace(Space(1) + Me.View.PanelTitle, String.Empty)
 	End Sub
@@ -172,7 +172,7 @@ Public Class PanelPresenterBase
 	Protected Overridable Sub SetUnsavedLabel(ByVal show As Boolean)
 		' Does nothing once the presenter is closing.
 		If Not _Closing Then
-			Dim unsavedlabel As Label = CType(Me.AppController.GetUISiteByName("UnsavedLabel"), Label)
+			Dim unsavedlabel As Label = CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.UnsavedLabel), Label)
 			unsavedlabel.Visible = show
 		End If
 	End Sub
@@ -323,24 +323,24 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Overridable Sub SetupDefaultLeftMenu()
-		Dim lm As MenuItem = CType(AppController.GetUISiteByName("LeftMenu"), MenuItem)
+		Dim lm As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.LeftMenu), MenuItem)
 		Dim lmi As MenuItem
 
 		' add 'Exit' menu item...
 		lmi = New MenuItem
-		lmi.Text = "Exit Application"
+		lmi.Text = Constants.AppMenuItems.ExitMenuItem
 		lm.MenuItems.Add(lmi)
 		AddHandler lmi.Click, AddressOf OnDefaultMenuItemClicked
 
 	End Sub
 
 	Protected Overridable Sub SetupDefaultRightMenu()
-		Dim rm As MenuItem = CType(AppController.GetUISiteByName("RightMenu"), MenuItem)
+		Dim rm As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), MenuItem)
 		Dim rmi As MenuItem
 
 		' add 'About' menu item...
 		rmi = New MenuItem
-		rmi.Text = "About..."
+		rmi.Text = Constants.AppMenuItems.AboutMenuItem
 		rm.MenuItems.Add(rmi)
 		AddHandler rmi.Click, AddressOf OnDefaultMenuItemClicked
 
@@ -367,7 +367,7 @@ Public Class PanelPresenterBase
 	Protected Overridable Sub AddMenuSeparator(ByVal menu As MenuItem)
 		Dim mitem As New MenuItem
 
-		mitem.Text = "-"
+		mitem.Text = Constants.AppMenuItems.MenuSeparator
 		menu.MenuItems.Add(mitem)
 	End Sub
 
@@ -383,7 +383,7 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Overridable Sub RemovePanelDataMenus()
-		Dim menu As MenuItem = CType(AppController.GetUISiteByName("LeftMenu"), MenuItem)
+		Dim menu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.LeftMenu), MenuItem)
 		Dim sidx As Integer
 
 		' Walks backwards so that removing an item does not skip the one after it.
@@ -407,7 +407,7 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Sub DisplayErrors(ByVal dataobject As BusinessBase, ByVal ctrl As Control)
-		Dim statusbar As StatusBar = CType(Me.AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+		Dim statusbar As StatusBar = CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
 
 		' Stops at the first broken check for this control. Checks for other fields before it
 		' reset to the default colors. If none match, the control ends in the default colors with
@@ -466,12 +466,12 @@ Public Class PanelPresenterBase
 		' Dispatches on the caption, so these strings must match the ones set in
 		' SetupDefaultLeftMenu and SetupDefaultRightMenu.
 		Select Case text
-			Case "Exit Application"
+			Case Constants.AppMenuItems.ExitMenuItem
 				' ContainingWorkspace must be set before Exit is chosen.
 				ContainingWorkspace.Remove(Me.View)
 				Application.Exit()
 
-			Case "About..."
+			Case Constants.AppMenuItems.AboutMenuItem
 				Dim dlgAbout As New AboutDialog
 				dlgAbout.ShowDialog()
 				dlgAbout.Dispose()
@@ -481,7 +481,7 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Overridable Sub OnPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
-		Dim statusbar As StatusBar = CType(Me.AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+		Dim statusbar As StatusBar = CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
 
 		' Acts on the first control whose Name equals the changed property name.
 		For Each ctrl As Control In DirectCast(Me.View, Control).Controls
@@ -500,14 +500,14 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Public Overridable Sub OnControlGotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
-		Dim statusbar As StatusBar = CType(Me.AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+		Dim statusbar As StatusBar = CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
 
 		' Saved so that LostFocus and DisplayErrors can restore the status text.
 		_OrigStatusBarText = statusbar.Text
 	End Sub
 
 	Public Overridable Sub OnControlLostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
-		Dim statusbar As StatusBar = CType(Me.AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+		Dim statusbar As StatusBar = CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
 
 		statusbar.Text = _OrigStatusBarText
 	End Sub

@@ -89,7 +89,7 @@ Partial Public Class Parm
 			db.FieldList = controller.GetFieldCodeProvider.PlotHeaderDataFieldList
 
 			'set version of plot data
-			SetProperty("VER", "2.0")
+			SetProperty(Constants.ParmFieldNameConstants.RecordVersion, AppInfo.RequiredRecordVersion)
 
 			' VER is set to 2.0 just before every write, so the file records it even when the
 			' user never edited it.

@@ -271,8 +271,8 @@ Public Class PlotDetailsEditPresenter
     Private Sub AddPanelDataMenuHandlers()
         If _DataMenuHandersSet = False Then
             ' The controller must return MenuItem objects for these names, or the cast throws.
-            Dim saveItem As MenuItem = CType(AppController.GetUISiteByName("Save"), MenuItem)
-            Dim cancelItem As MenuItem = CType(AppController.GetUISiteByName("Cancel"), MenuItem)
+            Dim saveItem As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+            Dim cancelItem As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
             AddHandler saveItem.Click, AddressOf Me.OnSaveMenuItemClicked
             AddHandler cancelItem.Click, AddressOf Me.OnCancelMenuItemClicked
@@ -289,8 +289,8 @@ Public Class PlotDetailsEditPresenter
     ''' </remarks>
     Private Sub RemovePanelDataMenuHandlers()
         If _DataMenuHandersSet = True Then
-            Dim saveItem As MenuItem = CType(AppController.GetUISiteByName("Save"), MenuItem)
-            Dim cancelItem As MenuItem = CType(AppController.GetUISiteByName("Cancel"), MenuItem)
+            Dim saveItem As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+            Dim cancelItem As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
             ' Same method on the same instance, so this removes exactly the delegate added on
             ' activation.
             RemoveHandler saveItem.Click, AddressOf Me.OnSaveMenuItemClicked

@@ -94,7 +94,7 @@ Public Class PlotDetailsPanel
         Me.InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        _Presenter = New PlotDetailsPresenter("PlotDetailsPanel", controller, Me, folio)
+        _Presenter = New PlotDetailsPresenter(Constants.PanelItems.PlotDetailsPanel, controller, Me, folio)
         ' Runs only after _Presenter is assigned, because registration can read the delegated
         ' properties.
         _Presenter.RegisterWithController(Me)

@@ -55,7 +55,7 @@ Public Class PlotDetailsPresenter
   Private Sub _View_PanelActivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles _View.PanelActivated
     MyBase.OnPanelActivated()
 
-    Dim StatusText As StatusBar = CType(AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+    Dim StatusText As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
     StatusText.Text = "Enter plot measurement details"
     SetMainPanelTitle()
 
@@ -105,7 +105,7 @@ Public Class PlotDetailsPresenter
     Dim MainMenu As System.Windows.Forms.MenuItem
     Dim WorkItem As System.Windows.Forms.MenuItem
 
-    MainMenu = CType(AppController.GetUISiteByName("RightMenu"), System.Windows.Forms.MenuItem)
+    MainMenu = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
     WorkItem = New System.Windows.Forms.MenuItem()
     WorkItem.Text = View.PanelTitle
     MainMenu.MenuItems.Add(WorkItem)
@@ -114,7 +114,7 @@ Public Class PlotDetailsPresenter
   End Sub
 
   Private Sub RemoveAsMenuItem()
-    Dim MainMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName("RightMenu"), System.Windows.Forms.MenuItem)
+    Dim MainMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
     Dim SofkeyItem As System.Windows.Forms.MenuItem
 
     For Each SofkeyItem In MainMenu.MenuItems

@@ -92,7 +92,7 @@ Public Class PlotFolio
 		' Replaces the last three characters of the file name, e.g. "P123.cfi" becomes
 		' "P123.nwk". A name shorter than three characters throws.
 		calculatedplotfile = String.Format("{0}{1}", origplotfile.Remove(origplotfile.Length - 3, 3), "nwk")
-		Dim newplotfilepath As String = String.Format("{0}\{1}", "\My Documents\CFI Plots\In Work", calculatedplotfile)
+		Dim newplotfilepath As String = String.Format("{0}\{1}", AppInfo.InWorkFolderPath, calculatedplotfile)
 
 		' An existing working copy is kept, so reopening a plot resumes earlier edits instead
 		' of starting again from the original.
@@ -159,7 +159,7 @@ Public Class PlotFolio
 		'Copy Work File to Finished file
 		Dim calculatedplotfile As String = String.Format("{0}{1}", origplotfile.Remove(origplotfile.Length - 3, 3), "out")
 		' Copy throws if this finished file already exists, before either delete runs.
-		Dim newplotfilepath As String = String.Format("{0}\{1}", "\My Documents\CFI Plots\Finished", calculatedplotfile)
+		Dim newplotfilepath As String = String.Format("{0}\{1}", AppInfo.FinishedFolderPath, calculatedplotfile)
 
 		' The finished copy is made before any delete, so a failed copy leaves the original
 		' and the working file in place.
@@ -167,7 +167,7 @@ Public Class PlotFolio
 
 		'Delete original cfi file
 		Dim calculatedOrigfile As String = String.Format("{0}{1}", origplotfile.Remove(origplotfile.Length - 3, 3), "cfi")
-		Dim originalfilepath As String = String.Format("{0}\{1}", "\My Documents\CFI Plots", calculatedOrigfile)
+		Dim originalfilepath As String = String.Format("{0}\{1}", AppInfo.DocumentFolderPath, calculatedOrigfile)
 
 		' The original is looked for in the CFI Plots folder under a .cfi name, not at the
 		' path first opened. File.Delete does nothing if it is not there.

@@ -67,7 +67,7 @@ Public Class PlotFuelsPanel
     InitializeComponent()
 
     ' Add any initialization after the InitializeComponent() call.
-    _Presenter = New PlotFuelsPresenter("PlotFuelsPanel", controller, Me, folio)
+    _Presenter = New PlotFuelsPresenter(Constants.PanelItems.PlotFuelsPanel, controller, Me, folio)
     ' _Presenter is set before this call. ID and the other delegating properties would fail on
     ' Nothing before that.
     _Presenter.RegisterWithController(Me)

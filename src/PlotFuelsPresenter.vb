@@ -33,7 +33,7 @@ Public Class PlotFuelsPresenter
   Private Sub _View_PanelActivated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _View.PanelActivated
     MyBase.OnPanelActivated()
 
-    Dim StatusText As StatusBar = CType(AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+    Dim StatusText As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
     StatusText.Text = "Enter plot fuels measurements"
     SetMainPanelTitle()
 
@@ -67,7 +67,7 @@ Public Class PlotFuelsPresenter
     Dim MainMenu As System.Windows.Forms.MenuItem
     Dim WorkItem As System.Windows.Forms.MenuItem
 
-    MainMenu = CType(AppController.GetUISiteByName("RightMenu"), System.Windows.Forms.MenuItem)
+    MainMenu = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
     WorkItem = New System.Windows.Forms.MenuItem()
     WorkItem.Text = View.PanelTitle
     MainMenu.MenuItems.Add(WorkItem)
@@ -76,7 +76,7 @@ Public Class PlotFuelsPresenter
   End Sub
 
   Private Sub RemoveAsMenuItem()
-    Dim MainMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName("RightMenu"), System.Windows.Forms.MenuItem)
+    Dim MainMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
     Dim SofkeyItem As System.Windows.Forms.MenuItem
 
     For Each SofkeyItem In MainMenu.MenuItems
@@ -89,16 +89,16 @@ Public Class PlotFuelsPresenter
   End Sub
 
   Private Sub AddPanelDataMenuHandlers()
-    Dim SaveMenu As MenuItem = CType(AppController.GetUISiteByName("Save"), MenuItem)
-    Dim CancelMenu As MenuItem = CType(AppController.GetUISiteByName("Cancel"), MenuItem)
+    Dim SaveMenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+    Dim CancelMenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
     AddHandler SaveMenu.Click, AddressOf OnSaveMenuItemClicked
     AddHandler CancelMenu.Click, AddressOf OnCancelMenuItemClicked
   End Sub
 
   Private Sub RemovePanelDataMenuHandlers()
-    Dim SaveMenu As MenuItem = CType(AppController.GetUISiteByName("Save"), MenuItem)
-    Dim CancelMenu As MenuItem = CType(AppController.GetUISiteByName("Cancel"), MenuItem)
+    Dim SaveMenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+    Dim CancelMenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
     RemoveHandler SaveMenu.Click, AddressOf OnSaveMenuItemClicked
     RemoveHandler CancelMenu.Click, AddressOf OnCancelMenuItemClicked

@@ -66,7 +66,7 @@ Public Class PlotListPanel
     InitializeComponent()
 
     ' Add any initialization after the InitializeComponent() call.
-    _Presenter = New PlotListPresenter("PlotListPanel", controller, Me)
+    _Presenter = New PlotListPresenter(Constants.PanelItems.PlotListPanel, controller, Me)
     _Presenter.RegisterWithController(Me)
   End Sub
 

@@ -66,7 +66,7 @@ Public Class PlotListPresenter
                  ByVal view As PlotListPanel)
     MyBase.New(id, controller, view)
     _View = view
-    view._DocumentList.SelectedDirectory = "CFI Plots"
+    view._DocumentList.SelectedDirectory = AppInfo.DocumentFolder
     ' The filter uses the "description|pattern" form and shows only files matching *.CFI.
     view._DocumentList.Filter = "New Plot files (*.CFI)|*.CFI"
     view._DocumentList.FilterIndex = 0
@@ -77,7 +77,7 @@ Public Class PlotListPresenter
   Private Sub _View_PanelActivated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _View.PanelActivated
     MyBase.OnPanelActivated()
 
-    Dim StatusText As StatusBar = CType(AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+    Dim StatusText As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
     ' Focus moves to the list so it receives key input straight away.
     CType(View, PlotListPanel)._DocumentList.Focus()
     StatusText.Text = "Tap a plot file from list to continue"
@@ -133,8 +133,8 @@ Public Class PlotListPresenter
   ''' after a failed open.
   ''' </summary>
   Protected Overrides Sub SetupMainMenu()
-    Dim LeftMenu As MenuItem = CType(AppController.GetUISiteByName("LeftMenu"), MenuItem)
-    Dim RightMenu As MenuItem = CType(AppController.GetUISiteByName("RightMenu"), MenuItem)
+    Dim LeftMenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.LeftMenu), MenuItem)
+    Dim RightMenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), MenuItem)
 
     ResetMenu(LeftMenu)
     ResetMenu(RightMenu)

@@ -56,7 +56,7 @@ Public Class PlotMainPanel
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        _Presenter = New PlotMainPresenter("PlotMainPanel", controller, Me, plotfilepath)
+        _Presenter = New PlotMainPresenter(Constants.PanelItems.PlotMainPanel, controller, Me, plotfilepath)
         ' The presenter constructor has already loaded the plot and filled the workspace, so
         ' registration happens with the pages in place.
         _Presenter.RegisterWithController(Me)

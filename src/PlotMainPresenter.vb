@@ -58,16 +58,16 @@ Public Class PlotMainPresenter
         End Using
 
         ' These four sites are removed again in OnPanelRemoved, so keep both lists in step.
-        AppController.UISites.Add("PlotMainPanelLabel", view.PanelTitleLabel)
-        AppController.UISites.Add("UnsavedLabel", view.UnsavedLabel)
-        AppController.UISites.Add("Save", New MenuItem)
-        AppController.UISites.Add("Cancel", New MenuItem)
+        AppController.UISites.Add(Constants.UISiteItems.PlotMainPanelLabel, view.PanelTitleLabel)
+        AppController.UISites.Add(Constants.UISiteItems.UnsavedLabel, view.UnsavedLabel)
+        AppController.UISites.Add(Constants.AppMenuItems.SaveMenuItem, New MenuItem)
+        AppController.UISites.Add(Constants.AppMenuItems.CancelMenuItem, New MenuItem)
 
         ' For a PLOT property of 12 the title reads "Plot 12:".
         view.PanelTitleLabel.Text = String.Format(PLOT_HEADER_FORMAT, _PlotFolio.Header.GetProperty("PLOT"))
         ' Menus are cleared before this screen's items are added, and pages are created before the
         ' menu is built.
-        ResetMainMenu(AppController.GetUISiteByName("MainAppMenuBar"))
+        ResetMainMenu(AppController.GetUISiteByName(Constants.UISiteItems.MainAppMenuBar))
         SetupMainPanels()
         SetupMainMenu()
         ' Without the summary module no page is shown at first.
@@ -88,11 +88,11 @@ Public Class PlotMainPresenter
     Public Overrides Sub OnPanelRemoved()
         MyBase.OnPanelRemoved()
         CType(View, PlotMainPanel).PlotMainWorkSpace.Clear()
-        AppController.Items.Remove("PlotData")
-        AppController.UISites.Remove("UnsavedLabel")
-        AppController.UISites.Remove("Save")
-        AppController.UISites.Remove("Cancel")
-        AppController.UISites.Remove("PlotMainPanelLabel")
+        AppController.Items.Remove(Constants.AppInfoItems.PlotData)
+        AppController.UISites.Remove(Constants.UISiteItems.UnsavedLabel)
+        AppController.UISites.Remove(Constants.AppMenuItems.SaveMenuItem)
+        AppController.UISites.Remove(Constants.AppMenuItems.CancelMenuItem)
+        AppController.UISites.Remove(Constants.UISiteItems.PlotMainPanelLabel)
     End Sub
 
 #End Region
@@ -120,7 +120,7 @@ Public Class PlotMainPresenter
                 Else
                     ContainingWorkspace.Remove(View)
                 End If
-            Case "About..."
+            Case Constants.AppMenuItems.AboutMenuItem
                 OnDefaultMenuItemClicked(sender, e)
         End Select
     End Sub
@@ -169,8 +169,8 @@ Public Class PlotMainPresenter
     End Sub
 
     Protected Overrides Sub SetupMainMenu()
-        Dim LeftMenu As MenuItem = AppController.GetUISiteByName("LeftMenu")
-        Dim RightMenu As MenuItem = AppController.GetUISiteByName("RightMenu")
+        Dim LeftMenu As MenuItem = AppController.GetUISiteByName(Constants.AppMenuItems.LeftMenu)
+        Dim RightMenu As MenuItem = AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu)
 
         AddPanelDataMenus(LeftMenu)
 
@@ -192,8 +192,8 @@ Public Class PlotMainPresenter
     End Sub
 
     Protected Overrides Sub ResetMainMenu(ByVal mainappmenu As System.Windows.Forms.MainMenu)
-        Dim leftMenu As MenuItem = AppController.GetUISiteByName("LeftMenu")
-        Dim rightMenu As MenuItem = AppController.GetUISiteByName("RightMenu")
+        Dim leftMenu As MenuItem = AppController.GetUISiteByName(Constants.AppMenuItems.LeftMenu)
+        Dim rightMenu As MenuItem = AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu)
 
         ResetMenu(leftMenu)
         ResetMenu(rightMenu)

@@ -100,7 +100,7 @@ Public Class PlotRegenPanel
 
         'Instantiate the presenter for this control, passing in a reference
         'to this panel and the current applicationcontroller.
-        _Presenter = New PlotRegenPresenter("PlotRegenPanel", controller, Me, folio)
+        _Presenter = New PlotRegenPresenter(Constants.PanelItems.PlotRegenPanel, controller, Me, folio)
 
         ' Called only after _Presenter is assigned, so the registration sees a panel whose
         ' forwarded properties work.

@@ -53,7 +53,7 @@ Public Class PlotRegenPresenter
         _View = view
         ' This key is removed again in _View_PanelRemoved, so it is held only while this panel
         ' exists.
-        AppController.UISites.Add("ActiveRegenLabel", view.ActiveRegenLabel)
+        AppController.UISites.Add(Constants.UISiteItems.ActiveRegenLabel, view.ActiveRegenLabel)
         _PlotFolio = folio
         _RegenListData = folio.RegenList
         AddAsMenuItem()
@@ -69,7 +69,7 @@ Public Class PlotRegenPresenter
         MyBase.OnPanelActivated()
         _View.RegenListView.Focus()
 
-        Dim mainStatusBar As StatusBar = CType(AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+        Dim mainStatusBar As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
         mainStatusBar.Text = "Enter Seedlings|Saplings measurements"
         SetMainPanelTitle()
         ' With no edit panel open, the data menus and the remove button have nothing to act on.
@@ -96,7 +96,7 @@ Public Class PlotRegenPresenter
         MyBase.OnPanelRemoved()
         RemoveAsMenuItem()
         _View.RegenEditWorkSpace.Clear()
-        AppController.UISites.Remove("ActiveRegenLabel")
+        AppController.UISites.Remove(Constants.UISiteItems.ActiveRegenLabel)
     End Sub
 
     Private Sub _View_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles _View.Resize
@@ -121,7 +121,7 @@ Public Class PlotRegenPresenter
     End Sub
 
     Private Sub AddAsMenuItem()
-        Dim rightMenu As MenuItem = CType(AppController.GetUISiteByName("RightMenu"), MenuItem)
+        Dim rightMenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), MenuItem)
         Dim regenMenuItem As New MenuItem
         regenMenuItem.Text = View.PanelTitle
         rightMenu.MenuItems.Add(regenMenuItem)
@@ -129,7 +129,7 @@ Public Class PlotRegenPresenter
     End Sub
 
     Private Sub RemoveAsMenuItem()
-        Dim rightMenu As MenuItem = CType(AppController.GetUISiteByName("RightMenu"), MenuItem)
+        Dim rightMenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), MenuItem)
         For Each item As MenuItem In rightMenu.MenuItems
             ' Items are matched by text, so the first item whose text equals PanelTitle is
             ' removed.
@@ -151,8 +151,8 @@ Public Class PlotRegenPresenter
         ' A non-numeric DBH makes CInt throw.
         _RegenListData = _PlotFolio.RegenList
         Dim dbh As Integer = 0
-        If Not String.IsNullOrEmpty(e.Regen.GetProperty("DBH")) Then
-            dbh = CInt(e.Regen.GetProperty("DBH"))
+        If Not String.IsNullOrEmpty(e.Regen.GetProperty(Constants.RegenFieldNameConstants.RegenDBH)) Then
+            dbh = CInt(e.Regen.GetProperty(Constants.RegenFieldNameConstants.RegenDBH))
         End If
         If dbh = 0 Then
             RegenTypeSelected(RegenType.Seedlings)
@@ -185,8 +185,8 @@ Public Class PlotRegenPresenter
                 editPanel.SaveWork()
                 _RegenListData = _PlotFolio.RegenList
                 Dim dbh As Integer = 0
-                If Not String.IsNullOrEmpty(editPanel.Regen.GetProperty("DBH")) Then
-                    dbh = CInt(editPanel.Regen.GetProperty("DBH"))
+                If Not String.IsNullOrEmpty(editPanel.Regen.GetProperty(Constants.RegenFieldNameConstants.RegenDBH)) Then
+                    dbh = CInt(editPanel.Regen.GetProperty(Constants.RegenFieldNameConstants.RegenDBH))
                 End If
                 If dbh = 0 Then
                     RegenTypeSelected(RegenType.Seedlings)
@@ -236,7 +236,7 @@ Public Class PlotRegenPresenter
             regenItem = _PlotFolio.GetRegenItem(CType(CType(sender, ListView).Items(selectedindex).Tag, PlotRegenListItem).RegenKey)
             ' There is at most one panel per regen. An already open regen is shown again rather
             ' than duplicated.
-            If Not regenEditWorkSpace.ContainsByName(regenItem.GetProperty("GUID")) Then
+            If Not regenEditWorkSpace.ContainsByName(regenItem.GetProperty(Constants.RegenFieldNameConstants.RegenID)) Then
                 Dim editPanel As New RegenEditPanel(AppController, _PlotFolio, regenItem)
                 regenEditWorkSpace.AutoScrollPosition = New Point(0, 0)
                 regenEditWorkSpace.Add(editPanel, DockStyle.None)
@@ -247,7 +247,7 @@ Public Class PlotRegenPresenter
                 AddHandler editPanel.SavedRegen, AddressOf OnRegenSaved
             Else
                 'toggle between regen list and editpanel display
-                regenEditWorkSpace.ShowInWorkspace(regenEditWorkSpace.GetPanelByName(regenItem.GetProperty("GUID")))
+                regenEditWorkSpace.ShowInWorkspace(regenEditWorkSpace.GetPanelByName(regenItem.GetProperty(Constants.RegenFieldNameConstants.RegenID)))
             End If
         End Using
     End Sub
@@ -259,7 +259,7 @@ Public Class PlotRegenPresenter
             ' The new regen is written to the plot file before any edit. It is then reloaded by
             ' GUID, so the panel edits the stored record and the list includes it.
             regenItem.Save(_PlotFolio.PlotFilePath, AppController)
-            regenItem = _PlotFolio.GetRegenItem(regenItem.GetProperty("GUID"))
+            regenItem = _PlotFolio.GetRegenItem(regenItem.GetProperty(Constants.RegenFieldNameConstants.RegenID))
             _RegenListData = _PlotFolio.RegenList
             Dim editPanel As New RegenEditPanel(AppController, _PlotFolio, regenItem)
             regenEditWorkSpace.AutoScrollPosition = New Point(0, 0)
@@ -268,8 +268,8 @@ Public Class PlotRegenPresenter
             regenEditWorkSpace.ShowInWorkspace(editPanel)
             AddHandler editPanel.SavedRegen, AddressOf OnRegenSaved
             Dim dbh As Integer = 0
-            If Not String.IsNullOrEmpty(regenItem.GetProperty("DBH")) Then
-                dbh = CInt(regenItem.GetProperty("DBH"))
+            If Not String.IsNullOrEmpty(regenItem.GetProperty(Constants.RegenFieldNameConstants.RegenDBH)) Then
+                dbh = CInt(regenItem.GetProperty(Constants.RegenFieldNameConstants.RegenDBH))
             End If
             If dbh = 0 Then
                 RegenTypeSelected(RegenType.Seedlings)
@@ -293,7 +293,7 @@ Public Class PlotRegenPresenter
             description = CType(_View.RegenListView.Items(currentindex).Tag, PlotRegenListItem).Description
         Else
             If regenEditWorkSpace.CurrentPanel Is Nothing Then Exit Sub
-            regenkey = CType(regenEditWorkSpace.CurrentPanel, RegenEditPanel).Regen.GetProperty("GUID")
+            regenkey = CType(regenEditWorkSpace.CurrentPanel, RegenEditPanel).Regen.GetProperty(Constants.RegenFieldNameConstants.RegenID)
             description = _View.ActiveRegenLabel.Text
         End If
 
@@ -314,7 +314,7 @@ Public Class PlotRegenPresenter
                 ' If another edit panel becomes current, the tab follows its DBH. Otherwise the
                 ' current tab is redrawn from the refreshed list.
                 If Not regenEditWorkSpace.CurrentPanel Is Nothing Then
-                    Dim dbhstr As String = CType(regenEditWorkSpace.CurrentPanel, RegenEditPanel).Regen.GetProperty("DBH")
+                    Dim dbhstr As String = CType(regenEditWorkSpace.CurrentPanel, RegenEditPanel).Regen.GetProperty(Constants.RegenFieldNameConstants.RegenDBH)
                     Dim dbh As Integer = 0
                     If Not String.IsNullOrEmpty(dbhstr) Then
                         dbh = CInt(dbhstr)

@@ -130,8 +130,8 @@ Public Class PlotSummaryEditPresenter
     Private Sub AddPanelDataMenuHandlers()
         ' The flag stops a second hookup, which would run save or cancel twice per click.
         If _DataMenuHandersSet Then Exit Sub
-        Dim savemenu As MenuItem = CType(AppController.GetUISiteByName("Save"), MenuItem)
-        Dim cancelmenu As MenuItem = CType(AppController.GetUISiteByName("Cancel"), MenuItem)
+        Dim savemenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+        Dim cancelmenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
         AddHandler savemenu.Click, AddressOf OnSaveMenuItemClicked
         AddHandler cancelmenu.Click, AddressOf OnCancelMenuItemClicked
@@ -141,8 +141,8 @@ Public Class PlotSummaryEditPresenter
     Private Sub RemovePanelDataMenuHandlers()
         ' Without a prior hookup there is nothing to remove.
         If Not _DataMenuHandersSet Then Exit Sub
-        Dim savemenu As MenuItem = CType(AppController.GetUISiteByName("Save"), MenuItem)
-        Dim cancelmenu As MenuItem = CType(AppController.GetUISiteByName("Cancel"), MenuItem)
+        Dim savemenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+        Dim cancelmenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
         RemoveHandler savemenu.Click, AddressOf OnSaveMenuItemClicked
         RemoveHandler cancelmenu.Click, AddressOf OnCancelMenuItemClicked
@@ -157,7 +157,7 @@ Public Class PlotSummaryEditPresenter
     End Sub
 
     Public Sub UpdateRecordVersionStamp()
-        _PlotHeader.SetProperty("VER", "2.0")
+        _PlotHeader.SetProperty(Constants.ParmFieldNameConstants.RecordVersion, AppInfo.RequiredRecordVersion)
     End Sub
     #End Region
 

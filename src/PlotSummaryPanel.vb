@@ -32,7 +32,7 @@ Public Class PlotSummaryPanel
         InitializeComponent()
         ' This must run after InitializeComponent, because the presenter's constructor adds the
         ' edit view to PlotSummaryEditWorkSpace and so needs it to exist.
-        _Presenter = New PlotSummaryPresenter("PlotSummaryPanel", controller, Me, folio)
+        _Presenter = New PlotSummaryPresenter(Constants.PanelItems.PlotSummaryPanel, controller, Me, folio)
         _Presenter.RegisterWithController(Me)
     End Sub
 

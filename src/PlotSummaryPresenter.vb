@@ -54,7 +54,7 @@ Public Class PlotSummaryPresenter
 
 #Region "Methods (private)"
     Private Sub AddAsMenuItem()
-        Dim rightmenu As MenuItem = CType(AppController.GetUISiteByName("RightMenu"), MenuItem)
+        Dim rightmenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), MenuItem)
         Dim smenu As New MenuItem
         smenu.Text = View.PanelTitle
         rightmenu.MenuItems.Add(smenu)
@@ -62,7 +62,7 @@ Public Class PlotSummaryPresenter
     End Sub
 
     Private Sub RemoveAsMenuItem()
-        Dim rightmenu As MenuItem = CType(AppController.GetUISiteByName("RightMenu"), MenuItem)
+        Dim rightmenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), MenuItem)
         ' Only the first item whose text matches is removed. The loop exits right after removing
         ' it, so it never keeps enumerating a collection that has changed.
         For Each smenu As MenuItem In rightmenu.MenuItems
@@ -82,7 +82,7 @@ Public Class PlotSummaryPresenter
 #Region "Event Handlers"
     Private Sub _View_PanelActivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles _View.PanelActivated
         MyBase.OnPanelActivated()
-        Dim mainstatusbar As StatusBar = CType(AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+        Dim mainstatusbar As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
         mainstatusbar.Text = "Enter plot information"
         SetMainPanelTitle()
         _PlotSummaryEditView.OnPanelActivated()
@@ -118,10 +118,10 @@ Public Class PlotSummaryPresenter
                            "Turn In Plot", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = DialogResult.OK Then
             Using New StatusBusy("Preparing plot file for turn-in...", AppController)
                 ' Dirtiness is checked on the main plot panel, not just this summary.
-                If AppController.GetWorkpanelByName("PlotMainPanel").IsDirty Then
+                If AppController.GetWorkpanelByName(Constants.PanelItems.PlotMainPanel).IsDirty Then
                     Using New StatusBusy("Saving changes...", AppController)
                         If MessageBox.Show("Choose OK to save all, or Cancel to return and review changes.", "Unsaved Changes", MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = DialogResult.OK Then
-                            AppController.GetWorkpanelByName("PlotMainPanel").SaveWork()
+                            AppController.GetWorkpanelByName(Constants.PanelItems.PlotMainPanel).SaveWork()
                         Else
                             ' Leaving here disposes both StatusBusy scopes and turns nothing in.
                             Exit Sub
@@ -133,7 +133,7 @@ Public Class PlotSummaryPresenter
                 _PlotSummaryEditView.UpdateRecordVersion()
                 _PlotSummaryEditView.SaveWork()
                 _Folio.TurnInPlot()
-                CType(AppController.GetWorkpanelByName("PlotMainPanel"), PlotMainPanel).ClosePanel()
+                CType(AppController.GetWorkpanelByName(Constants.PanelItems.PlotMainPanel), PlotMainPanel).ClosePanel()
             End Using
         End If
     End Sub

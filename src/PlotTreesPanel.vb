@@ -56,7 +56,7 @@ Public Class PlotTreesPanel : Inherits UserControl : Implements IWorkPanel
         ' SelectedValueChanged raised during its construction would reach a Nothing
         ' _Presenter; the flag makes the handler skip it.
         _IsLoading = True
-        _Presenter = New PlotTreesPresenter("PlotTreesPanel", controller, Me, folio)
+        _Presenter = New PlotTreesPresenter(Constants.PanelItems.PlotTreesPanel, controller, Me, folio)
         _Presenter.RegisterWithController(Me)
         _IsLoading = False
     End Sub

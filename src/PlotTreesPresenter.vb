@@ -69,7 +69,7 @@ Public Class PlotTreesPresenter
         _View = view
 
         ' Need to add label to AppController UISites collection
-        Me.AppController.UISites.Add("ActiveTreeLabel", view.ActiveTreeLabel)
+        Me.AppController.UISites.Add(Constants.UISiteItems.ActiveTreeLabel, view.ActiveTreeLabel)
         _PlotFolio = folio
         _TreeList = folio.TreeList
         Me.AddAsMenuItem()
@@ -92,7 +92,7 @@ Public Class PlotTreesPresenter
 
         _View.TreeListView.Focus()
 
-        statusbar = CType(Me.AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+        statusbar = CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
         statusbar.Text = "Enter tree measurements"
 
         ' Set the Panel title on mainform
@@ -136,7 +136,7 @@ Public Class PlotTreesPresenter
         MyBase.OnPanelRemoved()
         Me.RemoveAsMenuItem()
         _View.TreeEditWorkSpace.Clear()
-        Me.AppController.UISites.Remove("ActiveTreeLabel")
+        Me.AppController.UISites.Remove(Constants.UISiteItems.ActiveTreeLabel)
 
     End Sub
 
@@ -175,7 +175,7 @@ Public Class PlotTreesPresenter
 
         ' RemoveAsMenuItem finds this item by its text, so PanelTitle must not change while the
         ' panel is open.
-        rightmenu = CType(Me.AppController.GetUISiteByName("RightMenu"), MenuItem)
+        rightmenu = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), MenuItem)
         regenmenuitem = New MenuItem
         regenmenuitem.Text = View.PanelTitle
         rightmenu.MenuItems.Add(regenmenuitem)
@@ -188,7 +188,7 @@ Public Class PlotTreesPresenter
         Dim rightmenu As MenuItem
         Dim smenuitem As MenuItem
 
-        rightmenu = CType(Me.AppController.GetUISiteByName("RightMenu"), MenuItem)
+        rightmenu = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), MenuItem)
         ' Exit For must stay right after Remove, because the collection changes under the
         ' enumerator.
         For Each smenuitem In rightmenu.MenuItems
@@ -315,7 +315,7 @@ Public Class PlotTreesPresenter
             tree = _PlotFolio.GetTree(CType(CType(sender, ListView).Items(index).Tag, PlotTreesItem).TreeKey)
 
             ' Check to see if tree edit panel already exists
-            If Not workspace.ContainsByName(tree.GetProperty("GUID")) Then
+            If Not workspace.ContainsByName(tree.GetProperty(Constants.TreeFieldNameConstants.TreeID)) Then
 
                 ' Create a new child panel form
                 Dim psp As New TreeEditPanel(AppController, _PlotFolio, tree)    ' Presenter and view both instantiated
@@ -334,7 +334,7 @@ Public Class PlotTreesPresenter
 
                 ' Panel already exists within the workspace.  Get it by name
                 ' and then set it to be the current panel if required.
-                workspace.ShowInWorkspace(workspace.GetPanelByName(tree.GetProperty("GUID")))
+                workspace.ShowInWorkspace(workspace.GetPanelByName(tree.GetProperty(Constants.TreeFieldNameConstants.TreeID)))
 
             End If
 
@@ -358,7 +358,7 @@ Public Class PlotTreesPresenter
             newtree.Save(_PlotFolio.PlotFilePath, AppController)
 
             ' Now reload
-            newtree = _PlotFolio.GetTree(newtree.GetProperty("GUID"))
+            newtree = _PlotFolio.GetTree(newtree.GetProperty(Constants.TreeFieldNameConstants.TreeID))
 
             ' Refresh the in-memory tree item list 
             _TreeList = _PlotFolio.TreeList
@@ -412,7 +412,7 @@ Public Class PlotTreesPresenter
             treekey = CType(_View.TreeListView.Items(index).Tag, PlotTreesItem).TreeKey
             treedesc = CType(_View.TreeListView.Items(index).Tag, PlotTreesItem).ListDescription
         ElseIf Not workspace.CurrentPanel Is Nothing Then
-            treekey = CType(workspace.CurrentPanel, TreeEditPanel).Tree.GetProperty("GUID")
+            treekey = CType(workspace.CurrentPanel, TreeEditPanel).Tree.GetProperty(Constants.TreeFieldNameConstants.TreeID)
             ' Drops "Tree " (five characters) from the active tree label; the label must be at
             ' least five characters long or String.Remove throws.
             treedesc = _View.ActiveTreeLabel.Text.Remove(0, 5)
@@ -518,7 +518,7 @@ Public Class PlotTreesPresenter
                 _View.PeriodComboBox.SelectedIndex = _PeriodGroupList.Count - 1
             Else
                 _View.PeriodComboBox.SelectedValue = _
-                           CType(_View.TreeEditWorkSpace.CurrentPanel, TreeEditPanel).Tree.GetProperty("MEAS")
+                           CType(_View.TreeEditWorkSpace.CurrentPanel, TreeEditPanel).Tree.GetProperty(Constants.TreeFieldNameConstants.TreePeriod)
             End If
         End If
 

@@ -82,7 +82,7 @@ Public Class RegenEditPanel
         Me.InitializeComponent()
 
         ' The record's GUID becomes the panel ID reported through IWorkPanel.ID.
-        _Presenter = New RegenEditPresenter(regeninfo.GetProperty("GUID"), _
+        _Presenter = New RegenEditPresenter(regeninfo.GetProperty(Constants.RegenFieldNameConstants.RegenID), _
                                             controller, Me, folio, regeninfo)
         _Presenter.RegisterWithController(Me)
 

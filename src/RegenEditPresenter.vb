@@ -111,7 +111,7 @@ Public Class RegenEditPresenter
         Me.AddPanelDataMenuHandlers()
 
         ' Set the label in the MainForm showing the number of the active regen
-        CType(Me.AppController.GetUISiteByName("ActiveRegenLabel"), Label).Text = Me.GetActiveRegenLabelText()
+        CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.ActiveRegenLabel), Label).Text = Me.GetActiveRegenLabelText()
         ' Set menus appropriate to whether or not data has ever been saved.
         EnablePanelDataMenus(_Regen.IsDirty)
         SetUnsavedLabel(_Regen.IsDirty)
@@ -224,8 +224,8 @@ Public Class RegenEditPresenter
         ' The flag stops repeated activations from attaching the handlers twice, which would make
         ' one click run Save twice.
         If Not Me._DataMenuHandersSet Then
-            savemenuitem = CType(Me.AppController.GetUISiteByName("Save"), MenuItem)
-            cancelmenuitem = CType(Me.AppController.GetUISiteByName("Cancel"), MenuItem)
+            savemenuitem = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+            cancelmenuitem = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
             AddHandler savemenuitem.Click, AddressOf Me.OnSaveMenuItemClicked
             AddHandler cancelmenuitem.Click, AddressOf Me.OnCancelMenuItemClicked
@@ -243,8 +243,8 @@ Public Class RegenEditPresenter
 
         ' Handlers are detached only when they were attached.
         If Me._DataMenuHandersSet Then
-            savemenuitem = CType(Me.AppController.GetUISiteByName("Save"), MenuItem)
-            cancelmenuitem = CType(Me.AppController.GetUISiteByName("Cancel"), MenuItem)
+            savemenuitem = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+            cancelmenuitem = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
             RemoveHandler savemenuitem.Click, AddressOf Me.OnSaveMenuItemClicked
             RemoveHandler cancelmenuitem.Click, AddressOf Me.OnCancelMenuItemClicked
             Me._DataMenuHandersSet = False
@@ -256,7 +256,7 @@ Public Class RegenEditPresenter
     Private Sub UpdateView()
 
         ' Reload the object
-        _Regen = _Folio.GetRegenItem(_Regen.GetProperty("GUID"))
+        _Regen = _Folio.GetRegenItem(_Regen.GetProperty(Constants.RegenFieldNameConstants.RegenID))
 
         ' Reload controls with data in the rebuilt dataset
         Me.LoadControls(Me.AppController.GetFieldCodeProvider().RegenListCodes, _Regen)
@@ -266,7 +266,7 @@ Public Class RegenEditPresenter
         EnablePanelDataMenus(_Regen.IsDirty)
 
         ' Update the active regen record label
-        CType(Me.AppController.GetUISiteByName("ActiveRegenLabel"), Label).Text = Me.GetActiveRegenLabelText()
+        CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.ActiveRegenLabel), Label).Text = Me.GetActiveRegenLabelText()
 
     End Sub
 
@@ -276,10 +276,10 @@ Public Class RegenEditPresenter
         Dim action As String
 
         ' Get the species description for the active regen record
-        action = Me.AppController.GetFieldCodeProvider().RegenListCodes.Item("SPECIES").Item(_Regen.GetProperty("SPECIES"))
+        action = Me.AppController.GetFieldCodeProvider().RegenListCodes.Item(Constants.RegenFieldNameConstants.RegenSpeciesCode).Item(_Regen.GetProperty(Constants.RegenFieldNameConstants.RegenSpeciesCode))
 
         ' For example, DBH 12 and species description X give "12 - X".
-        Return String.Format("{0} - {1}", _Regen.GetProperty("DBH"), action)
+        Return String.Format("{0} - {1}", _Regen.GetProperty(Constants.RegenFieldNameConstants.RegenDBH), action)
 
 
     End Function

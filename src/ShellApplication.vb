@@ -16,7 +16,7 @@ Public Class ShellApplication
             Dim fieldCodes As New FieldCodeProvider(controller)
             ' Registered before the shell form runs, because presenters call GetFieldCodeProvider
             ' while they are being constructed.
-            controller.Add("FieldCodes", fieldCodes)
+            controller.Add(Constants.AppInfoItems.FieldCodes, fieldCodes)
         Catch ex As FieldCodeProvider.FieldCodeException
             MessageBox.Show(String.Format("{0} {1}", ex.Message, "Program cannot continue."), _
                 title, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -45,19 +45,19 @@ Public Class ShellApplication
     Private Sub ConstructAppDataFolders()
 
         'App data sttored in "\My Documents\CFI Plots"
-        If IO.Directory.Exists("\My Documents\CFI Plots") = False Then
+        If IO.Directory.Exists(AppInfo.DocumentFolderPath) = False Then
             'construct the folders
-            IO.Directory.CreateDirectory("\My Documents\CFI Plots")
+            IO.Directory.CreateDirectory(AppInfo.DocumentFolderPath)
             ' CreateDirectory does nothing if the folder already exists.
-            IO.Directory.CreateDirectory("\My Documents\CFI Plots\In Work")
-            IO.Directory.CreateDirectory("\My Documents\CFI Plots\Finished")
+            IO.Directory.CreateDirectory(AppInfo.InWorkFolderPath)
+            IO.Directory.CreateDirectory(AppInfo.FinishedFolderPath)
         Else
             ' An existing parent may lack either subfolder, so each one is checked on its own.
-            If IO.Directory.Exists("\My Documents\CFI Plots\In Work") = False Then
-                IO.Directory.CreateDirectory("\My Documents\CFI Plots\In Work")
+            If IO.Directory.Exists(AppInfo.InWorkFolderPath) = False Then
+                IO.Directory.CreateDirectory(AppInfo.InWorkFolderPath)
             End If
-            If IO.Directory.Exists("\My Documents\CFI Plots\Finished") = False Then
-                IO.Directory.CreateDirectory("\My Documents\CFI Plots\Finished")
+            If IO.Directory.Exists(AppInfo.FinishedFolderPath) = False Then
+                IO.Directory.CreateDirectory(AppInfo.FinishedFolderPath)
             End If
         End If
 

@@ -44,9 +44,9 @@ Public Class Tree
     Public ReadOnly Property TaperDiameter As String
         Get
             Dim TaperDia As Single = 0.0
-            If Not String.IsNullOrEmpty(GetProperty("DBH")) Then
-                If CSng(GetProperty("DBH")) <> 0 Then
-                    TaperDia = CSng(GetProperty("DBH")) * 0.1 * 0.8
+            If Not String.IsNullOrEmpty(GetProperty(Constants.TreeFieldNameConstants.TreeDBH)) Then
+                If CSng(GetProperty(Constants.TreeFieldNameConstants.TreeDBH)) <> 0 Then
+                    TaperDia = CSng(GetProperty(Constants.TreeFieldNameConstants.TreeDBH)) * 0.1 * 0.8
                 End If
             End If
             Return TaperDia.ToString
@@ -58,27 +58,27 @@ Public Class Tree
     ''' exists, and every rule argument captures this PropertiesList.
     ''' </summary>
     Protected Overrides Sub AddErrorChecks()
-        ErrorCheckRules.AddCheck(AddressOf QUARARA.CFIFielder.ErrorChecking.QUARARAErrorChecks.StringRequired, "TREE")
-        ErrorCheckRules.AddCheck(AddressOf ValidTreeNumber, "TREE")
-        ErrorCheckRules.AddCheck(AddressOf SingleOccuranceOfTreeNumber, "TREE")
+        ErrorCheckRules.AddCheck(AddressOf QUARARA.CFIFielder.ErrorChecking.QUARARAErrorChecks.StringRequired, Constants.TreeFieldNameConstants.TreeNumber)
+        ErrorCheckRules.AddCheck(AddressOf ValidTreeNumber, Constants.TreeFieldNameConstants.TreeNumber)
+        ErrorCheckRules.AddCheck(AddressOf SingleOccuranceOfTreeNumber, Constants.TreeFieldNameConstants.TreeNumber)
 
         ErrorCheckRules.AddCheck(AddressOf QUARARA.CFIFielder.ErrorChecking.QUARARAErrorChecks.DBHGrowing, _
-                                 New ErrorChecking.QUARARAErrorChecks.DBHGrowingRuleArgs(CType("DBH", String), PropertiesList, "MEAS"))
-        If PropertiesList.ContainsKey("HGHT") Then ErrorCheckRules.AddCheck(AddressOf QUARARA.CFIFielder.ErrorChecking.QUARARAErrorChecks.HeightGrowing, _
-                                 New ErrorChecking.QUARARAErrorChecks.HeightGrowingRuleArgs(CType("HGHT", String), PropertiesList, "MEAS"))
+                                 New ErrorChecking.QUARARAErrorChecks.DBHGrowingRuleArgs(Constants.TreeFieldNameConstants.TreeDBH, PropertiesList, Constants.TreeFieldNameConstants.TreePeriod))
+        If PropertiesList.ContainsKey(Constants.TreeFieldNameConstants.TreeHeight) Then ErrorCheckRules.AddCheck(AddressOf QUARARA.CFIFielder.ErrorChecking.QUARARAErrorChecks.HeightGrowing, _
+                                 New ErrorChecking.QUARARAErrorChecks.HeightGrowingRuleArgs(Constants.TreeFieldNameConstants.TreeHeight, PropertiesList, Constants.TreeFieldNameConstants.TreePeriod))
         ' If the tracking type matches none of the cases, fieldname stays empty.
         Dim fieldname As String = String.Empty
         Select Case TreeLifeCycleTrackingType
             Case TreeTrackingType.History
-                fieldname = "HISTORY"
+                fieldname = Constants.TreeFieldNameConstants.TreeHistory
             Case TreeTrackingType.Class
-                fieldname = "CLASS"
+                fieldname = Constants.TreeFieldNameConstants.TreeClass
             Case TreeTrackingType.Status
-                fieldname = "STATUS"
+                fieldname = Constants.TreeFieldNameConstants.TreeStatus
         End Select
 
         ErrorCheckRules.AddCheck(AddressOf QUARARA.CFIFielder.ErrorChecking.QUARARAErrorChecks.TreeTrackingTrend, _
-                                 New ErrorChecking.QUARARAErrorChecks.TreeTrackingTrendRuleArgs(fieldname, PropertiesList, "MEAS", TreeLifeCycleTrackingType))
+                                 New ErrorChecking.QUARARAErrorChecks.TreeTrackingTrendRuleArgs(fieldname, PropertiesList, Constants.TreeFieldNameConstants.TreePeriod, TreeLifeCycleTrackingType))
 
     End Sub
 
@@ -109,7 +109,7 @@ Public Class Tree
         Dim TestingDuplication As New System.Collections.Generic.List(Of String)
 
         Dim tmpval As String = CType(target, Tree).GetProperty(e.FieldName)
-        Dim tmpPeriod As String = CType(target, Tree).GetProperty("MEAS")
+        Dim tmpPeriod As String = CType(target, Tree).GetProperty(Constants.TreeFieldNameConstants.TreePeriod)
         For Each plotTree In Me.TreePlotFolio.TreeList
             If plotTree.TreePeriod.Equals(tmpPeriod) Then
                 If Not Testing.Contains(plotTree.TreeNumber) Then

@@ -40,7 +40,7 @@ Public Class TreeEditPanel
         InitializeComponent()
 
         'Instantiate the EditTreePresenter
-        _Presenter = New TreeEditPresenter(atree.GetProperty("GUID"), controller, Me, folio, atree)
+        _Presenter = New TreeEditPresenter(atree.GetProperty(Constants.TreeFieldNameConstants.TreeID), controller, Me, folio, atree)
 
         'Set up communication w its Controller
         _Presenter.RegisterWithController(Me)
@@ -198,7 +198,7 @@ Public Class TreeEditPresenter
 
         AddPanelDataMenuHandlers()
         ' For TREE "12" and MEAS "3" the header reads "Tree 12 - 3".
-        DirectCast(AppController.GetUISiteByName("ActiveTreeLabel"), Label).Text = String.Format(TREE_HEADER_FORMAT, _Tree.GetProperty("TREE"), _Tree.GetProperty("MEAS"))
+        DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.ActiveTreeLabel), Label).Text = String.Format(TREE_HEADER_FORMAT, _Tree.GetProperty(Constants.TreeFieldNameConstants.TreeNumber), _Tree.GetProperty(Constants.TreeFieldNameConstants.TreePeriod))
         EnablePanelDataMenus(_Tree.IsDirty)
         SetUnsavedLabel(_Tree.IsDirty)
         SetHeaderBackgroundColor()
@@ -213,7 +213,7 @@ Public Class TreeEditPresenter
         RemovePanelDataMenuHandlers()
         ' Undoes any Gold highlight so the shared label does not keep this tree's colour after
         ' deactivation.
-        DirectCast(AppController.GetUISiteByName("ActiveTreeLabel"), Label).BackColor = _View.BackColor
+        DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.ActiveTreeLabel), Label).BackColor = _View.BackColor
     End Sub
 
     Private Sub _View_PanelRemoved(ByVal sender As Object, ByVal e As System.EventArgs) Handles _View.PanelRemoved
@@ -281,14 +281,14 @@ Public Class TreeEditPresenter
     ''' </summary>
     Private Sub OnTaperTextBox_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         'Save status bar text for later restoration
-        Dim sb As StatusBar = DirectCast(AppController.GetUISiteByName("MainStatusBar"), StatusBar)
-        _OrigStatusBarText = DirectCast(AppController.GetUISiteByName("MainStatusBar"), StatusBar).Text
+        Dim sb As StatusBar = DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
+        _OrigStatusBarText = DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar).Text
         sb.Text = String.Format("Calculated Taper Diameter is {0}", _Tree.TaperDiameter)
     End Sub
 
     Private Sub OnTaperTextBox_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         'Put original status text back
-        Dim sb As StatusBar = DirectCast(AppController.GetUISiteByName("MainStatusBar"), StatusBar)
+        Dim sb As StatusBar = DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
         sb.Text = _OrigStatusBarText
     End Sub
     ''' <summary>
@@ -306,8 +306,8 @@ Public Class TreeEditPresenter
 
     Private Sub AddPanelDataMenuHandlers()
         If Not _DataMenuHandersSet Then
-            Dim save As MenuItem = DirectCast(AppController.GetUISiteByName("Save"), MenuItem)
-            Dim cancel As MenuItem = DirectCast(AppController.GetUISiteByName("Cancel"), MenuItem)
+            Dim save As MenuItem = DirectCast(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+            Dim cancel As MenuItem = DirectCast(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
             AddHandler save.Click, AddressOf OnSaveMenuItemClicked
             AddHandler cancel.Click, AddressOf OnCancelMenuItemClicked
             _DataMenuHandersSet = True
@@ -316,8 +316,8 @@ Public Class TreeEditPresenter
 
     Private Sub RemovePanelDataMenuHandlers()
         If _DataMenuHandersSet Then
-            Dim save As MenuItem = DirectCast(AppController.GetUISiteByName("Save"), MenuItem)
-            Dim cancel As MenuItem = DirectCast(AppController.GetUISiteByName("Cancel"), MenuItem)
+            Dim save As MenuItem = DirectCast(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
+            Dim cancel As MenuItem = DirectCast(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
             RemoveHandler save.Click, AddressOf OnSaveMenuItemClicked
             RemoveHandler cancel.Click, AddressOf OnCancelMenuItemClicked
             _DataMenuHandersSet = False
@@ -329,20 +329,20 @@ Public Class TreeEditPresenter
     ''' moves to the new instance.
     ''' </summary>
     Private Sub UpdateView()
-        _Tree = _Folio.GetTree(_Tree.GetProperty("GUID"))
+        _Tree = _Folio.GetTree(_Tree.GetProperty(Constants.TreeFieldNameConstants.TreeID))
         LoadControls(AppController.GetFieldCodeProvider.TreeListCodes, _Tree)
         SetUnsavedLabel(_Tree.IsDirty)
         EnablePanelDataMenus(_Tree.IsDirty)
-        DirectCast(AppController.GetUISiteByName("ActiveTreeLabel"), Label).Text = String.Format(TREE_HEADER_FORMAT, _Tree.GetProperty("TREE"), _Tree.GetProperty("MEAS"))
+        DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.ActiveTreeLabel), Label).Text = String.Format(TREE_HEADER_FORMAT, _Tree.GetProperty(Constants.TreeFieldNameConstants.TreeNumber), _Tree.GetProperty(Constants.TreeFieldNameConstants.TreePeriod))
     End Sub
 
     Private Sub SetHeaderBackgroundColor()
         ' Gold marks a tree with no MEAS or one measured before the current period, for example
         ' MEAS 2 with period 3.
-        If String.IsNullOrEmpty(_Tree.GetProperty("MEAS")) OrElse _Tree.GetProperty("MEAS") < _Folio.CurrentPeriod Then
-            DirectCast(AppController.GetUISiteByName("ActiveTreeLabel"), Label).BackColor = System.Drawing.Color.Gold
+        If String.IsNullOrEmpty(_Tree.GetProperty(Constants.TreeFieldNameConstants.TreePeriod)) OrElse _Tree.GetProperty(Constants.TreeFieldNameConstants.TreePeriod) < _Folio.CurrentPeriod Then
+            DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.ActiveTreeLabel), Label).BackColor = System.Drawing.Color.Gold
         Else
-            DirectCast(AppController.GetUISiteByName("ActiveTreeLabel"), Label).BackColor = _View.BackColor
+            DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.ActiveTreeLabel), Label).BackColor = _View.BackColor
         End If
     End Sub
 
@@ -350,7 +350,7 @@ Public Class TreeEditPresenter
         MyBase.SetControlEventHandlers()
         ' Only top-level controls named exactly "TAPER" get the status bar handlers.
         For Each ctl As Control In _View.Controls
-            If ctl.Name.Equals("TAPER") Then
+            If ctl.Name.Equals(Constants.TreeFieldNameConstants.TreeTaperDiameter) Then
                 AddHandler ctl.GotFocus, AddressOf OnTaperTextBox_GotFocus
                 AddHandler ctl.LostFocus, AddressOf OnTaperTextBox_LostFocus
             End If
@@ -363,7 +363,7 @@ Public Class TreeEditPresenter
     Protected Overrides Sub RemoveControlEventHandlers()
         MyBase.RemoveControlEventHandlers()
         For Each ctl As Control In _View.Controls
-            If ctl.Name.Equals("TAPER") Then
+            If ctl.Name.Equals(Constants.TreeFieldNameConstants.TreeTaperDiameter) Then
                 RemoveHandler ctl.GotFocus, AddressOf OnTaperTextBox_GotFocus
                 RemoveHandler ctl.LostFocus, AddressOf OnTaperTextBox_LostFocus
             End If

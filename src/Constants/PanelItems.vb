@@ -1,7 +1,6 @@
 Namespace Constants
     ''' <summary>
-    ''' Panel name strings. The member plotFuelsPanel starts in lower case, but its value is
-    ''' "PlotFuelsPanel".
+    ''' Panel name strings kept as constants so every reference uses the same spelling.
     ''' </summary>
     Public Class PanelItems
 
@@ -11,7 +10,7 @@ Namespace Constants
         Public Const PlotDetailsPanel As String = "PlotDetailsPanel"
         Public Const PlotTreesPanel As String = "PlotTreesPanel"
         Public Const PlotRegenPanel As String = "PlotRegenPanel"
-        Public Const plotFuelsPanel As String = "PlotFuelsPanel"
+        Public Const PlotFuelsPanel As String = "PlotFuelsPanel"
 
     End Class
 End Namespace

@@ -152,7 +152,7 @@ Namespace ErrorChecking
                 ' Visits are matched to this tree by number. Only the first visit seen for each
                 ' period is kept, and later duplicates are ignored.
                 For Each treevisit As PlotTreesItem In DirectCast(target, Tree).PlotFolio.TreeList
-                    If treevisit.TreeNumber.Equals(DirectCast(target, Tree).GetProperty("TREE")) AndAlso Not TreeHistory.ContainsKey(treevisit.TreePeriod) Then
+                    If treevisit.TreeNumber.Equals(DirectCast(target, Tree).GetProperty(Constants.TreeFieldNameConstants.TreeNumber)) AndAlso Not TreeHistory.ContainsKey(treevisit.TreePeriod) Then
                         TreeHistory.Add(treevisit.TreePeriod, treevisit.DBH)
                     End If
                 Next
@@ -212,7 +212,7 @@ Namespace ErrorChecking
                 Dim CurrentHt As String = Values(e.FieldName)
 
                 For Each treevisit As PlotTreesItem In DirectCast(target, Tree).PlotFolio.TreeList
-                    If treevisit.TreeNumber.Equals(DirectCast(target, Tree).GetProperty("TREE")) AndAlso Not TreeHistory.ContainsKey(treevisit.TreePeriod) Then
+                    If treevisit.TreeNumber.Equals(DirectCast(target, Tree).GetProperty(Constants.TreeFieldNameConstants.TreeNumber)) AndAlso Not TreeHistory.ContainsKey(treevisit.TreePeriod) Then
                         TreeHistory.Add(treevisit.TreePeriod, treevisit.Height)
                     End If
                 Next
@@ -264,7 +264,7 @@ Namespace ErrorChecking
                 Dim CurrentTrackingCode As String = Values(e.FieldName)
 
                 For Each treevisit As PlotTreesItem In DirectCast(target, Tree).PlotFolio.TreeList
-                    If treevisit.TreeNumber.Equals(DirectCast(target, Tree).GetProperty("TREE")) AndAlso Not TreeHistory.ContainsKey(treevisit.TreePeriod) Then
+                    If treevisit.TreeNumber.Equals(DirectCast(target, Tree).GetProperty(Constants.TreeFieldNameConstants.TreeNumber)) AndAlso Not TreeHistory.ContainsKey(treevisit.TreePeriod) Then
                         TreeHistory.Add(treevisit.TreePeriod, treevisit.Tracking)
                     End If
                 Next
