@@ -128,7 +128,7 @@ Public Class FieldCodeProvider
     Private Sub ReadCodes()
         ' This is a root-relative path with no drive letter, as Windows CE devices use.
         Dim filePath As String = AppInfo.AppFilePath & AppInfo.FieldCodeFile
-        Dim Reader As FileStream = Nothing
+        Dim codeStream As FileStream = Nothing
         Dim inLine As String = String.Empty
 
         Dim recordType As Integer = Integer.MinValue
@@ -137,14 +137,14 @@ Public Class FieldCodeProvider
         ' Only a missing file is turned into a FieldCodeException; other I/O errors reach the
         ' caller unchanged.
         Try
-            Reader = New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
+            codeStream = New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
         Catch ex As FileNotFoundException
             Throw New FieldCodeException(String.Format("{0} not Found.", filePath))
         End Try
         ' Disposing the StreamReader also closes the FileStream opened above.
-        Using FS As New StreamReader(Reader)
-            While Not FS.EndOfStream
-                inLine = FS.ReadLine
+        Using reader As New StreamReader(codeStream)
+            While Not reader.EndOfStream
+                inLine = reader.ReadLine
                 ' Column 1 holds the record type. A blank line gives an empty string and is
                 ' rejected; a non-digit makes CInt throw InvalidCastException instead.
                 If Not (String.IsNullOrEmpty(Mid(inLine, pos, 1))) Then

@@ -35,9 +35,9 @@ Public Class MainAppForm
 #End Region
 
   Private Sub MainAppForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-    Dim oSearchPanel As PlotListPanel = New PlotListPanel(_AppController)
-    MainWorkspace.Add(oSearchPanel, DockStyle.Fill)
-    MainWorkspace.ShowInWorkspace(oSearchPanel)
+    Dim oPlotListPanel As PlotListPanel = New PlotListPanel(_AppController)
+    MainWorkspace.Add(oPlotListPanel, DockStyle.Fill)
+    MainWorkspace.ShowInWorkspace(oPlotListPanel)
 
   End Sub
 

@@ -178,7 +178,7 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Overridable Sub LoadControls(ByVal listcodes As Dictionary(Of String, Dictionary(Of String, String)), _
-			ByVal databoject As BusinessBase)
+			ByVal dataobject As BusinessBase)
 
 		' While this is True, UpdateListControl and UpdateValueControl ignore the change events
 		' raised by assigning values. Any load failure is rethrown as PanelPresenterException, and
@@ -189,10 +189,10 @@ Public Class PanelPresenterBase
 			' Only direct children of the view are visited. Controls without a matching property are
 			' left unchanged.
 			For Each ctrl As Control In DirectCast(Me.View, Control).Controls
-				If databoject.PropertiesList.ContainsKey(ctrl.Name) Then
+				If dataobject.PropertiesList.ContainsKey(ctrl.Name) Then
 					If TypeOf ctrl Is DateTimePicker Then
 						Try
-							DirectCast(ctrl, DateTimePicker).Value = CDate(databoject.GetProperty(ctrl.Name))
+							DirectCast(ctrl, DateTimePicker).Value = CDate(dataobject.GetProperty(ctrl.Name))
 						Catch ex As Exception
 							Throw New PanelPresenterException(String.Format("Error loading {0}.", ctrl.Name), ex)
 						End Try
@@ -206,14 +206,14 @@ Public Class PanelPresenterBase
 							DirectCast(ctrl, ListControl).DataSource = bindingitems
 							DirectCast(ctrl, ListControl).DisplayMember = "Value"
 							DirectCast(ctrl, ListControl).ValueMember = "Key"
-							DirectCast(ctrl, ListControl).SelectedValue = databoject.GetProperty(ctrl.Name)
+							DirectCast(ctrl, ListControl).SelectedValue = dataobject.GetProperty(ctrl.Name)
 						Catch ex As Exception
 							Throw New PanelPresenterException(String.Format("Error loading codes for {0}.", ctrl.Name), ex)
 						End Try
 					ElseIf TypeOf ctrl Is NumericUpDown Then
 						' Empty text loads as 0. Otherwise CInt rounds half to even, so "12.5" gives
 						' 12 and "13.5" gives 14.
-						If String.IsNullOrEmpty(databoject.GetProperty(ctrl.Name)) Then
+						If String.IsNullOrEmpty(dataobject.GetProperty(ctrl.Name)) Then
 							Try
 								DirectCast(ctrl, NumericUpDown).Value = 0
 							Catch ex As Exception
@@ -221,20 +221,20 @@ Public Class PanelPresenterBase
 							End Try
 						Else
 							Try
-								DirectCast(ctrl, NumericUpDown).Value = CInt(databoject.GetProperty(ctrl.Name))
+								DirectCast(ctrl, NumericUpDown).Value = CInt(dataobject.GetProperty(ctrl.Name))
 							Catch ex As Exception
 								Throw New PanelPresenterException(String.Format("Error loading {0}.", ctrl.Name), ex)
 							End Try
 						End If
 					Else
 						Try
-							ctrl.Text = databoject.GetProperty(ctrl.Name)
+							ctrl.Text = dataobject.GetProperty(ctrl.Name)
 						Catch ex As Exception
 							Throw New PanelPresenterException(String.Format("Error loading {0}.", ctrl.Name), ex)
 						End Try
 					End If
 					' Colours each control from the object's broken checks as it is loaded.
-					DisplayErrors(databoject, ctrl)
+					DisplayErrors(dataobject, ctrl)
 				End If
 			Next ctrl
 		Finally

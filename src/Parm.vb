@@ -3,13 +3,13 @@ Imports QUARARA.CFIFielder.ErrorChecking
 Partial Public Class Parm
 	Inherits BusinessBase
 
-	Private ParmPlotFolio As PlotFolio = Nothing
+	Private _PlotFolio As PlotFolio = Nothing
 
 	Private _MyFieldCodeLists As New Dictionary(Of String, Dictionary(Of String, String))
 
 	Public ReadOnly Property PlotFolio() As PlotFolio
 		Get
-			Return ParmPlotFolio
+			Return _PlotFolio
 		End Get
 	End Property
 
@@ -33,7 +33,7 @@ Partial Public Class Parm
 	''' </summary>
 	Private Sub New(ByVal plotfolio As PlotFolio, ByVal plotfilepath As String, ByVal controller As ApplicationController)
 		'constructor for fetch
-		ParmPlotFolio = plotfolio
+		_PlotFolio = plotfolio
 		_MyFieldCodeLists = controller.GetFieldCodeProvider.PlotHeaderListCodes
 		Fetch(plotfilepath, controller)
 
@@ -58,7 +58,7 @@ Partial Public Class Parm
 
 		' The folio reloads the header from the file into PlotFolio.Header, so this instance
 		' is no longer the one the folio holds.
-		ParmPlotFolio.RefreshHeader()
+		_PlotFolio.RefreshHeader()
 		MarkAsClean()
 		MarkAsOld()
 	End Sub
@@ -98,7 +98,7 @@ Partial Public Class Parm
 	End Sub
 
 	Private Sub Delete()
-		Using db As New PlotDataProvider(ParmPlotFolio.PlotFilePath)
+		Using db As New PlotDataProvider(_PlotFolio.PlotFilePath)
 			db.ExecuteDeleteRecord(PropertiesList("GUID"))
 		End Using
 	End Sub

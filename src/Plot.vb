@@ -3,13 +3,13 @@ Imports QUARARA.CFIFielder.ErrorChecking
 Partial Public Class Plot
 	Inherits BusinessBase
 
-	Private PlotPlotFolio As PlotFolio = Nothing
+	Private _PlotFolio As PlotFolio = Nothing
 
 	Private _MyFieldCodeLists As New Dictionary(Of String, Dictionary(Of String, String))
 
 	Public ReadOnly Property PlotFolio() As PlotFolio
 		Get
-			Return PlotPlotFolio
+			Return _PlotFolio
 		End Get
 	End Property
 
@@ -32,7 +32,7 @@ Partial Public Class Plot
 	''' </summary>
 	Private Sub New(ByVal plotfolio As PlotFolio, ByVal controller As ApplicationController)
 		'constructor for new plot
-		PlotPlotFolio = plotfolio
+		_PlotFolio = plotfolio
 		_MyFieldCodeLists = controller.GetFieldCodeProvider.PlotListCodes
 
 		AddErrorChecks()
@@ -41,7 +41,7 @@ Partial Public Class Plot
 
 	Private Sub New(ByVal plotfolio As PlotFolio, ByVal plotfilepath As String, ByVal controller As ApplicationController)
 		'constructor for fetch
-		PlotPlotFolio = plotfolio
+		_PlotFolio = plotfolio
 		_MyFieldCodeLists = controller.GetFieldCodeProvider.PlotListCodes
 
 		Fetch(plotfilepath, controller)
@@ -71,7 +71,7 @@ Partial Public Class Plot
 
 		' The folio reloads the plot from the file into PlotFolio.Plot, replacing this
 		' instance there even though it is still marked clean and old.
-		PlotPlotFolio.RefreshPlot()
+		_PlotFolio.RefreshPlot()
 		MarkAsClean()
 		MarkAsOld()
 	End Sub
@@ -105,7 +105,7 @@ Partial Public Class Plot
 	End Sub
 
 	Private Sub Delete()
-		Using db As New PlotDataProvider(PlotPlotFolio.PlotFilePath)
+		Using db As New PlotDataProvider(_PlotFolio.PlotFilePath)
 			db.ExecuteDeleteRecord(PropertiesList("GUID"))
 		End Using
 	End Sub

@@ -130,18 +130,18 @@ Public Class PlotDataProvider : Implements IDisposable
     End Sub
 
     Private Function ReadLine(ByVal linenumber As Integer, ByVal linetype As RecordType) As Dictionary(Of String, String)
-        Dim mfirstLine As String
+        Dim line As String
         Dim indx As Integer
         Dim record() As String
 
         indx = Integer.MinValue
-        mfirstLine = String.Empty
+        line = String.Empty
         Dim datavalue As New Dictionary(Of String, String)
 
         ' linenumber is the zero-based key assigned in LoadFileRecords, and the error messages
         ' report it in that form.
-        mfirstLine = _FileRecords(linenumber)
-        record = Split(mfirstLine, ",")
+        line = _FileRecords(linenumber)
+        record = Split(line, ",")
 
         Select Case linetype
             Case RecordType.PlotHeader

@@ -19,7 +19,7 @@ Public Class PlotDetailsEditPresenter
     ''' Guards against attaching the Save and Cancel handlers twice. WorkSpace re-raises activation
     ''' for a panel that is already current, and a second handler would run each save twice.
     ''' </summary>
-    Private _DataMenuHandersSet As Boolean = False
+    Private _DataMenuHandlersSet As Boolean = False
     Private _Folio As PlotFolio = Nothing
     ''' <summary>
     ''' WithEvents: assigning a new plot in UpdateView moves the PropertyChanged subscription to the
@@ -269,14 +269,14 @@ Public Class PlotDetailsEditPresenter
     ''' the shell menu.
     ''' </remarks>
     Private Sub AddPanelDataMenuHandlers()
-        If _DataMenuHandersSet = False Then
+        If _DataMenuHandlersSet = False Then
             ' The controller must return MenuItem objects for these names, or the cast throws.
             Dim saveItem As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
             Dim cancelItem As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
             AddHandler saveItem.Click, AddressOf Me.OnSaveMenuItemClicked
             AddHandler cancelItem.Click, AddressOf Me.OnCancelMenuItemClicked
-            _DataMenuHandersSet = True
+            _DataMenuHandlersSet = True
         End If
     End Sub
 
@@ -288,14 +288,14 @@ Public Class PlotDetailsEditPresenter
     ''' the shell menu.
     ''' </remarks>
     Private Sub RemovePanelDataMenuHandlers()
-        If _DataMenuHandersSet = True Then
+        If _DataMenuHandlersSet = True Then
             Dim saveItem As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
             Dim cancelItem As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
             ' Same method on the same instance, so this removes exactly the delegate added on
             ' activation.
             RemoveHandler saveItem.Click, AddressOf Me.OnSaveMenuItemClicked
             RemoveHandler cancelItem.Click, AddressOf Me.OnCancelMenuItemClicked
-            _DataMenuHandersSet = False
+            _DataMenuHandlersSet = False
 
         End If
     End Sub

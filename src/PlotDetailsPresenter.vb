@@ -16,12 +16,12 @@ Public Class PlotDetailsPresenter
   ''' </summary>
   Public Overrides ReadOnly Property IsDirty() As Boolean
     Get
-      Dim UsercControl As Control
+      Dim childControl As Control
       Dim DirtyOne As Boolean
 
-      For Each UsercControl In _View.PlotDetailsEditWorkSpace.Controls
-        If TypeOf UsercControl Is IWorkPanel Then
-          If CType(UsercControl, IWorkPanel).IsDirty Then
+      For Each childControl In _View.PlotDetailsEditWorkSpace.Controls
+        If TypeOf childControl Is IWorkPanel Then
+          If CType(childControl, IWorkPanel).IsDirty Then
             DirtyOne = True
             Exit For
           End If
@@ -55,8 +55,8 @@ Public Class PlotDetailsPresenter
   Private Sub _View_PanelActivated(ByVal sender As Object, ByVal e As System.EventArgs) Handles _View.PanelActivated
     MyBase.OnPanelActivated()
 
-    Dim StatusText As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
-    StatusText.Text = "Enter plot measurement details"
+    Dim MainStatusBar As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
+    MainStatusBar.Text = "Enter plot measurement details"
     SetMainPanelTitle()
 
     ' The hosted edit panel is activated only after the status text and title are set.
@@ -90,12 +90,12 @@ Public Class PlotDetailsPresenter
   ''' Every saveable IWorkPanel is saved, whether or not it is dirty.
   ''' </summary>
   Public Overrides Sub SaveWork()
-    Dim UsercControl As Control
+    Dim childControl As Control
 
-    For Each UsercControl In _View.PlotDetailsEditWorkSpace.Controls
-      If TypeOf UsercControl Is IWorkPanel Then
-        If CType(UsercControl, IWorkPanel).IsSaveable Then
-          CType(UsercControl, IWorkPanel).SaveWork()
+    For Each childControl In _View.PlotDetailsEditWorkSpace.Controls
+      If TypeOf childControl Is IWorkPanel Then
+        If CType(childControl, IWorkPanel).IsSaveable Then
+          CType(childControl, IWorkPanel).SaveWork()
         End If
       End If
     Next
@@ -115,13 +115,13 @@ Public Class PlotDetailsPresenter
 
   Private Sub RemoveAsMenuItem()
     Dim MainMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
-    Dim SofkeyItem As System.Windows.Forms.MenuItem
+    Dim SoftkeyItem As System.Windows.Forms.MenuItem
 
-    For Each SofkeyItem In MainMenu.MenuItems
+    For Each SoftkeyItem In MainMenu.MenuItems
       ' Items are matched by text, so only the first item with this title is removed. Exit For
       ' also stops the loop from enumerating a collection it has just changed.
-      If SofkeyItem.Text = View.PanelTitle Then
-        MainMenu.MenuItems.Remove(SofkeyItem)
+      If SoftkeyItem.Text = View.PanelTitle Then
+        MainMenu.MenuItems.Remove(SoftkeyItem)
         Exit For
       End If
     Next

@@ -240,9 +240,9 @@ Public Class PlotRegenList
 			Dim data As ArrayList = db.ExecuteListReader(PlotDataProvider.ReadListCommandType.RetrieveRegen)
 
 			' Each record becomes one item, in the order the reader returns them.
-			For Each treeinfo As Dictionary(Of String, String) In data
-				Me.Add(New PlotRegenListItem(controller, treeinfo))
-			Next treeinfo
+			For Each regeninfo As Dictionary(Of String, String) In data
+				Me.Add(New PlotRegenListItem(controller, regeninfo))
+			Next regeninfo
 
 		End Using
 	End Sub

@@ -33,8 +33,8 @@ Public Class PlotFuelsPresenter
   Private Sub _View_PanelActivated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _View.PanelActivated
     MyBase.OnPanelActivated()
 
-    Dim StatusText As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
-    StatusText.Text = "Enter plot fuels measurements"
+    Dim MainStatusBar As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
+    MainStatusBar.Text = "Enter plot fuels measurements"
     SetMainPanelTitle()
 
     ' Save and Cancel are shared menu items. Handlers go on at activation and come off at
@@ -77,12 +77,12 @@ Public Class PlotFuelsPresenter
 
   Private Sub RemoveAsMenuItem()
     Dim MainMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
-    Dim SofkeyItem As System.Windows.Forms.MenuItem
+    Dim SoftkeyItem As System.Windows.Forms.MenuItem
 
-    For Each SofkeyItem In MainMenu.MenuItems
+    For Each SoftkeyItem In MainMenu.MenuItems
       ' Matching is by text, so the title must be unique among the right menu items.
-      If SofkeyItem.Text = View.PanelTitle Then
-        MainMenu.MenuItems.Remove(SofkeyItem)
+      If SoftkeyItem.Text = View.PanelTitle Then
+        MainMenu.MenuItems.Remove(SoftkeyItem)
         Exit For
       End If
     Next

@@ -77,10 +77,10 @@ Public Class PlotListPresenter
   Private Sub _View_PanelActivated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles _View.PanelActivated
     MyBase.OnPanelActivated()
 
-    Dim StatusText As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
+    Dim MainStatusBar As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
     ' Focus moves to the list so it receives key input straight away.
     CType(View, PlotListPanel)._DocumentList.Focus()
-    StatusText.Text = "Tap a plot file from list to continue"
+    MainStatusBar.Text = "Tap a plot file from list to continue"
 
     SetupMainMenu()
   End Sub

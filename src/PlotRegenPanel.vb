@@ -203,7 +203,7 @@ Public Class PlotRegenPanel
     Private Sub RegenEditWorkSpace_PanelChanged(ByVal sender As Object, ByVal e As PanelChangedEventArgs) Handles RegenEditWorkSpace.PanelChanged
 
         ' Forwards the inner workspace's panel change with its original sender and arguments.
-        _Presenter.OnRegenEditWorkpacePanelChanged(sender, e)
+        _Presenter.OnRegenEditWorkspacePanelChanged(sender, e)
 
     End Sub
 

@@ -161,7 +161,7 @@ Public Class PlotRegenPresenter
         End If
     End Sub
 
-    Public Sub OnRegenEditWorkpacePanelChanged(ByVal sender As Object, ByVal e As PanelChangedEventArgs)
+    Public Sub OnRegenEditWorkspacePanelChanged(ByVal sender As Object, ByVal e As PanelChangedEventArgs)
         If e.Panel Is Nothing Then
             _View.ActiveRegenLabel.Text = NoRegenSelected
             EnablePanelDataMenus(False)

@@ -6,7 +6,7 @@ Public Class PlotSummaryEditPresenter
     Inherits PanelPresenterBase
     #Region "Fields"
     Private WithEvents _View As PlotSummaryEditPanel = Nothing
-    Private _DataMenuHandersSet As Boolean = False
+    Private _DataMenuHandlersSet As Boolean = False
     Private _Folio As PlotFolio = Nothing
     ''' <summary>
     ''' WithEvents keeps the unsaved label and menus in step with header changes. Reassigning in
@@ -129,24 +129,24 @@ Public Class PlotSummaryEditPresenter
 
     Private Sub AddPanelDataMenuHandlers()
         ' The flag stops a second hookup, which would run save or cancel twice per click.
-        If _DataMenuHandersSet Then Exit Sub
+        If _DataMenuHandlersSet Then Exit Sub
         Dim savemenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
         Dim cancelmenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
         AddHandler savemenu.Click, AddressOf OnSaveMenuItemClicked
         AddHandler cancelmenu.Click, AddressOf OnCancelMenuItemClicked
-        _DataMenuHandersSet = True
+        _DataMenuHandlersSet = True
     End Sub
 
     Private Sub RemovePanelDataMenuHandlers()
         ' Without a prior hookup there is nothing to remove.
-        If Not _DataMenuHandersSet Then Exit Sub
+        If Not _DataMenuHandlersSet Then Exit Sub
         Dim savemenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
         Dim cancelmenu As MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
         RemoveHandler savemenu.Click, AddressOf OnSaveMenuItemClicked
         RemoveHandler cancelmenu.Click, AddressOf OnCancelMenuItemClicked
-        _DataMenuHandersSet = False
+        _DataMenuHandlersSet = False
     End Sub
 
     Private Sub UpdateView()

@@ -7,9 +7,9 @@ Public Class PlotTreesItem
     Private _TreeID As String = String.Empty
     Private _TreeNumber As String = String.Empty
     Private _TreePeriod As String = String.Empty
-    Private TreeDBH As String = String.Empty
-    Private TreeHeight As String = String.Empty
-    Private TreeTracking As String = String.Empty
+    Private _TreeDBH As String = String.Empty
+    Private _TreeHeight As String = String.Empty
+    Private _TreeTracking As String = String.Empty
     Private _ListDescription As String = String.Empty
 
     Public ReadOnly Property TreeKey As String
@@ -39,17 +39,17 @@ Public Class PlotTreesItem
     End Property
     Public ReadOnly Property DBH As String
         Get
-            Return TreeDBH
+            Return _TreeDBH
         End Get
     End Property
     Public ReadOnly Property Height As String
         Get
-            Return TreeHeight
+            Return _TreeHeight
         End Get
     End Property
     Public ReadOnly Property Tracking As String
         Get
-            Return TreeTracking
+            Return _TreeTracking
         End Get
     End Property
 
@@ -67,24 +67,24 @@ Public Class PlotTreesItem
         Me._TreeID = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeID)
         Me._TreeNumber = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeNumber)
         Me._TreePeriod = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreePeriod)
-        Me.TreeDBH = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeDBH)
+        Me._TreeDBH = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeDBH)
         ' HGHT is optional in the record. When it is missing, the Integer 0 is converted and
         ' stored as the string "0".
         If data.ContainsKey(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeHeight) Then
-            Me.TreeHeight = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeHeight)
+            Me._TreeHeight = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeHeight)
         Else
-            Me.TreeHeight = 0
+            Me._TreeHeight = 0
         End If
 
         ' The tracking value comes from the one field that matches the project tracking type.
         ' If the type matches none of the three cases, Tracking stays empty.
         Select Case controller.GetFieldCodeProvider.ProjectTreeTracking
             Case TreeTrackingType.History
-                Me.TreeTracking = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeHistory)
+                Me._TreeTracking = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeHistory)
             Case TreeTrackingType.Class
-                Me.TreeTracking = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeClass)
+                Me._TreeTracking = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeClass)
             Case TreeTrackingType.Status
-                Me.TreeTracking = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeStatus)
+                Me._TreeTracking = data(QUARARA.CFIFielder.Constants.TreeFieldNameConstants.TreeStatus)
         End Select
 
         ' For example, TREE "12" in MEAS "2" gives "12 - 2".

@@ -106,6 +106,6 @@ Public Class PlotTreesPanel : Inherits UserControl : Implements IWorkPanel
     End Sub
 
     Private Sub TreeEditWorkSpace_PanelChanged(ByVal sender As Object, ByVal e As PanelChangedEventArgs) Handles TreeEditWorkSpace.PanelChanged
-        _Presenter.OnTreeEditWorkpacePanelChanged(sender, e)
+        _Presenter.OnTreeEditWorkspacePanelChanged(sender, e)
     End Sub
 End Class

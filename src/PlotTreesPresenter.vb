@@ -171,15 +171,15 @@ Public Class PlotTreesPresenter
     Private Sub AddAsMenuItem()
 
         Dim rightmenu As MenuItem
-        Dim regenmenuitem As MenuItem
+        Dim treesmenuitem As MenuItem
 
         ' RemoveAsMenuItem finds this item by its text, so PanelTitle must not change while the
         ' panel is open.
         rightmenu = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), MenuItem)
-        regenmenuitem = New MenuItem
-        regenmenuitem.Text = View.PanelTitle
-        rightmenu.MenuItems.Add(regenmenuitem)
-        AddHandler regenmenuitem.Click, AddressOf Me.OnMenuItemClicked
+        treesmenuitem = New MenuItem
+        treesmenuitem.Text = View.PanelTitle
+        rightmenu.MenuItems.Add(treesmenuitem)
+        AddHandler treesmenuitem.Click, AddressOf Me.OnMenuItemClicked
 
     End Sub
 
@@ -230,7 +230,7 @@ Public Class PlotTreesPresenter
     End Sub
 
     ' Editable panel in the work space has been changed
-    Public Sub OnTreeEditWorkpacePanelChanged(ByVal sender As Object, ByVal e As PanelChangedEventArgs)
+    Public Sub OnTreeEditWorkspacePanelChanged(ByVal sender As Object, ByVal e As PanelChangedEventArgs)
 
         If e.Panel Is Nothing Then
             _View.ActiveTreeLabel.Text = NoTreeSelected
@@ -318,17 +318,17 @@ Public Class PlotTreesPresenter
             If Not workspace.ContainsByName(tree.GetProperty(Constants.TreeFieldNameConstants.TreeID)) Then
 
                 ' Create a new child panel form
-                Dim psp As New TreeEditPanel(AppController, _PlotFolio, tree)    ' Presenter and view both instantiated
+                Dim ttep As New TreeEditPanel(AppController, _PlotFolio, tree)    ' Presenter and view both instantiated
 
                 ' Add the new form item to the list of tabbed workspace pages
                 workspace.AutoScrollPosition = New Point(0, 0)
-                workspace.Add(psp, DockStyle.None)
+                workspace.Add(ttep, DockStyle.None)
                 ' Width is set after Add to match the workspace client area.
-                psp.Width = workspace.ClientSize.Width
-                workspace.ShowInWorkspace(psp)
+                ttep.Width = workspace.ClientSize.Width
+                workspace.ShowInWorkspace(ttep)
 
                 ' Register the SavedTree event handler
-                AddHandler psp.SavedTree, AddressOf OnTreeSaved
+                AddHandler ttep.SavedTree, AddressOf OnTreeSaved
 
             Else
 
@@ -528,21 +528,21 @@ Public Class PlotTreesPresenter
     ' with unique tree item periods.
     Private Sub GenerateTreePeriodGroups()
 
-        Dim plp_sorted As SortedList(Of String, String)
-        Dim plp_tpi As PlotTreesItem
+        Dim sortedperiods As SortedList(Of String, String)
+        Dim treeitem As PlotTreesItem
 
         ' Periods are sorted as strings, so "9" sorts after "10". For example, "2015", "2010",
         ' "2015" become ("2010","2010") and ("2015","2015").
-        plp_sorted = New SortedList(Of String, String)
-        For Each plp_tpi In _TreeList
-            If Not plp_sorted.ContainsKey(plp_tpi.TreePeriod) Then
-                plp_sorted.Add(plp_tpi.TreePeriod, plp_tpi.TreePeriod)
+        sortedperiods = New SortedList(Of String, String)
+        For Each treeitem In _TreeList
+            If Not sortedperiods.ContainsKey(treeitem.TreePeriod) Then
+                sortedperiods.Add(treeitem.TreePeriod, treeitem.TreePeriod)
             End If
         Next
         _PeriodGroupList = New ArrayList
         ' The ArrayList holds KeyValuePair entries for data binding; an empty tree list gives an
         ' empty list.
-        _PeriodGroupList.AddRange(plp_sorted)
+        _PeriodGroupList.AddRange(sortedperiods)
 
     End Sub
 

@@ -7,11 +7,11 @@ Imports QUARARA.CFIFielder.Constants
 Public Class Regen
     Inherits BusinessBase
 
-    Private RegenPlotFolio As PlotFolio = Nothing
+    Private _PlotFolio As PlotFolio = Nothing
 
     Public ReadOnly Property PlotFolio As PlotFolio
         Get
-            Return Me.RegenPlotFolio
+            Return Me._PlotFolio
         End Get
     End Property
 
@@ -34,7 +34,7 @@ Public Class Regen
     ''' file.
     ''' </summary>
     Private Sub New(plotfolio As PlotFolio, controller As ApplicationController, regenID As String)
-        Me.RegenPlotFolio = plotfolio
+        Me._PlotFolio = plotfolio
         Me._MyFieldCodeLists = controller.GetFieldCodeProvider.RegenListCodes()
         Me.Fetch(plotfolio.PlotFilePath, controller, regenID)
         Me.AddErrorChecks()
@@ -46,7 +46,7 @@ Public Class Regen
     ''' that appears twice makes PropertiesList.Add throw.
     ''' </summary>
     Private Sub New(plotfolio As PlotFolio, controller As ApplicationController)
-        Me.RegenPlotFolio = plotfolio
+        Me._PlotFolio = plotfolio
         Me._MyFieldCodeLists = controller.GetFieldCodeProvider.RegenListCodes()
         For Each f As Generic.KeyValuePair(Of Integer, FieldDataDefinition) In controller.GetFieldCodeProvider.RegenDataFieldList
             If f.Value.Name.Equals(Constants.RegenFieldNameConstants.RegenID) Then
@@ -95,7 +95,7 @@ Public Class Regen
             Me.Update(plotfilepath, controller)
         End If
         ' The list is refreshed after the write so that it reflects the file.
-        Me.RegenPlotFolio.RefreshRegenList()
+        Me._PlotFolio.RefreshRegenList()
         Me.MarkAsClean()
         Me.MarkAsOld()
     End Sub

@@ -18,7 +18,7 @@ Public Class RegenEditPresenter
     Private WithEvents _View As RegenEditPanel = Nothing
 
     ' Object variables
-    Private _DataMenuHandersSet As Boolean = False
+    Private _DataMenuHandlersSet As Boolean = False
     Private _Folio As PlotFolio = Nothing
 
     ' Regen object
@@ -223,13 +223,13 @@ Public Class RegenEditPresenter
 
         ' The flag stops repeated activations from attaching the handlers twice, which would make
         ' one click run Save twice.
-        If Not Me._DataMenuHandersSet Then
+        If Not Me._DataMenuHandlersSet Then
             savemenuitem = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
             cancelmenuitem = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
 
             AddHandler savemenuitem.Click, AddressOf Me.OnSaveMenuItemClicked
             AddHandler cancelmenuitem.Click, AddressOf Me.OnCancelMenuItemClicked
-            Me._DataMenuHandersSet = True
+            Me._DataMenuHandlersSet = True
         End If
 
 
@@ -242,12 +242,12 @@ Public Class RegenEditPresenter
         Dim cancelmenuitem As MenuItem
 
         ' Handlers are detached only when they were attached.
-        If Me._DataMenuHandersSet Then
+        If Me._DataMenuHandlersSet Then
             savemenuitem = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
             cancelmenuitem = CType(Me.AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
             RemoveHandler savemenuitem.Click, AddressOf Me.OnSaveMenuItemClicked
             RemoveHandler cancelmenuitem.Click, AddressOf Me.OnCancelMenuItemClicked
-            Me._DataMenuHandersSet = False
+            Me._DataMenuHandlersSet = False
         End If
 
     End Sub
@@ -273,13 +273,13 @@ Public Class RegenEditPresenter
     ' Build label to display in mainform describing the active regen record
     Private Function GetActiveRegenLabelText() As String
 
-        Dim action As String
+        Dim species As String
 
         ' Get the species description for the active regen record
-        action = Me.AppController.GetFieldCodeProvider().RegenListCodes.Item(Constants.RegenFieldNameConstants.RegenSpeciesCode).Item(_Regen.GetProperty(Constants.RegenFieldNameConstants.RegenSpeciesCode))
+        species = Me.AppController.GetFieldCodeProvider().RegenListCodes.Item(Constants.RegenFieldNameConstants.RegenSpeciesCode).Item(_Regen.GetProperty(Constants.RegenFieldNameConstants.RegenSpeciesCode))
 
         ' For example, DBH 12 and species description X give "12 - X".
-        Return String.Format("{0} - {1}", _Regen.GetProperty(Constants.RegenFieldNameConstants.RegenDBH), action)
+        Return String.Format("{0} - {1}", _Regen.GetProperty(Constants.RegenFieldNameConstants.RegenDBH), species)
 
 
     End Function

@@ -13,27 +13,27 @@ Public Class Tree
     ''' </summary>
     Private Const DEFAULT_TREE_NUMBER_PATTERN As String = "<{0}>"
 
-    Private TreePlotFolio As PlotFolio = Nothing
+    Private _PlotFolio As PlotFolio = Nothing
     Private _MyFieldCodeLists As New Generic.Dictionary(Of String, Generic.Dictionary(Of String, String))
     ''' <summary>
     ''' Starts as History. Both constructors replace it with the project's tracking type before
     ''' the checks are added.
     ''' </summary>
-    Private TreeLifeCycleTrackingType As TreeTrackingType = TreeTrackingType.History
+    Private _TrackingType As TreeTrackingType = TreeTrackingType.History
     ''' <summary>
     ''' True only while the load constructor runs its checks. SingleOccuranceOfTreeNumber reads
     ''' it.
     ''' </summary>
-    Private IsLoading As Boolean
+    Private _IsLoading As Boolean
 
     Public ReadOnly Property PlotFolio As PlotFolio
         Get
-            Return Me.TreePlotFolio
+            Return Me._PlotFolio
         End Get
     End Property
     Public ReadOnly Property TrackingType As TreeTrackingType
         Get
-            Return Me.TreeLifeCycleTrackingType
+            Return Me._TrackingType
         End Get
     End Property
 
@@ -68,7 +68,7 @@ Public Class Tree
                                  New ErrorChecking.QUARARAErrorChecks.HeightGrowingRuleArgs(Constants.TreeFieldNameConstants.TreeHeight, PropertiesList, Constants.TreeFieldNameConstants.TreePeriod))
         ' If the tracking type matches none of the cases, fieldname stays empty.
         Dim fieldname As String = String.Empty
-        Select Case TreeLifeCycleTrackingType
+        Select Case _TrackingType
             Case TreeTrackingType.History
                 fieldname = Constants.TreeFieldNameConstants.TreeHistory
             Case TreeTrackingType.Class
@@ -78,7 +78,7 @@ Public Class Tree
         End Select
 
         ErrorCheckRules.AddCheck(AddressOf QUARARA.CFIFielder.ErrorChecking.QUARARAErrorChecks.TreeTrackingTrend, _
-                                 New ErrorChecking.QUARARAErrorChecks.TreeTrackingTrendRuleArgs(fieldname, PropertiesList, Constants.TreeFieldNameConstants.TreePeriod, TreeLifeCycleTrackingType))
+                                 New ErrorChecking.QUARARAErrorChecks.TreeTrackingTrendRuleArgs(fieldname, PropertiesList, Constants.TreeFieldNameConstants.TreePeriod, _TrackingType))
 
     End Sub
 
@@ -110,7 +110,7 @@ Public Class Tree
 
         Dim tmpval As String = CType(target, Tree).GetProperty(e.FieldName)
         Dim tmpPeriod As String = CType(target, Tree).GetProperty(Constants.TreeFieldNameConstants.TreePeriod)
-        For Each plotTree In Me.TreePlotFolio.TreeList
+        For Each plotTree In Me._PlotFolio.TreeList
             If plotTree.TreePeriod.Equals(tmpPeriod) Then
                 If Not Testing.Contains(plotTree.TreeNumber) Then
                     Testing.Add(plotTree.TreeNumber)
@@ -122,7 +122,7 @@ Public Class Tree
 
         ' Outside loading, any match in the period fails. During loading, a single match is
         ' allowed and only a number listed twice or more fails.
-        If IsLoading = False AndAlso Testing.Contains(tmpval) Then
+        If _IsLoading = False AndAlso Testing.Contains(tmpval) Then
             SingleOccuranceOfTreeNumber = False
             e.Description = String.Format("Tree number {0} already exists.", tmpval)
         ElseIf TestingDuplication.Contains(tmpval) Then
@@ -137,26 +137,26 @@ Public Class Tree
         ' require use of factory methods
     End Sub
     ''' <summary>
-    ''' IsLoading is set before the checks and cleared after them, so the tree number duplicate
+    ''' _IsLoading is set before the checks and cleared after them, so the tree number duplicate
     ''' check runs in its loading mode.
     ''' </summary>
     Private Sub New(plotfolio As PlotFolio, controller As ApplicationController, treeID As String)
-        Me.IsLoading = True
-        Me.TreePlotFolio = plotfolio
+        Me._IsLoading = True
+        Me._PlotFolio = plotfolio
         Me._MyFieldCodeLists = controller.GetFieldCodeProvider.TreeListCodes()
-        Me.TreeLifeCycleTrackingType = controller.GetFieldCodeProvider.ProjectTreeTracking
+        Me._TrackingType = controller.GetFieldCodeProvider.ProjectTreeTracking
         Me.Fetch(plotfolio.PlotFilePath, controller, treeID)
         Me.AddErrorChecks()
         Me.ErrorCheckRules.CheckRules()
-        Me.IsLoading = False
+        Me._IsLoading = False
     End Sub
 
     Private Sub New(plotfolio As PlotFolio, controller As ApplicationController)
-        ' TreePlotFolio must be set before the field loop, because NextDefaultNumber and
+        ' _PlotFolio must be set before the field loop, because NextDefaultNumber and
         ' CurrentPeriod read it.
-        Me.TreePlotFolio = plotfolio
+        Me._PlotFolio = plotfolio
         Me._MyFieldCodeLists = controller.GetFieldCodeProvider.TreeListCodes
-        Me.TreeLifeCycleTrackingType = controller.GetFieldCodeProvider.ProjectTreeTracking
+        Me._TrackingType = controller.GetFieldCodeProvider.ProjectTreeTracking
         For Each f As Generic.KeyValuePair(Of Integer, FieldDataDefinition) In controller.GetFieldCodeProvider.TreeDataFieldList
             If f.Value.Name.Equals(Constants.TreeFieldNameConstants.TreeID) Then
                 Dim id As System.Guid = Guid.NewGuid
@@ -165,12 +165,12 @@ Public Class Tree
                 ' New trees get a numbered placeholder and the plot's current period.
                 Me.PropertiesList.Add(f.Value.Name, String.Format(DEFAULT_TREE_NUMBER_PATTERN, NextDefaultNumber()))
             ElseIf f.Value.Name.Equals(Constants.TreeFieldNameConstants.TreePeriod) Then
-                Me.PropertiesList.Add(f.Value.Name, Me.TreePlotFolio.CurrentPeriod)
+                Me.PropertiesList.Add(f.Value.Name, Me._PlotFolio.CurrentPeriod)
             Else
                 Me.PropertiesList.Add(f.Value.Name, String.Empty)
             End If
         Next
-        ' IsLoading stays False here, so a tree number that already exists in the period fails
+        ' _IsLoading stays False here, so a tree number that already exists in the period fails
         ' at once.
         Me.MarkAsNew()
         Me.AddErrorChecks()
@@ -202,7 +202,7 @@ Public Class Tree
             Me.Update(plotfilepath, controller)
         End If
         ' The list is refreshed after the write so that it reflects the file.
-        Me.TreePlotFolio.RefreshTreeList()
+        Me._PlotFolio.RefreshTreeList()
         Me.MarkAsClean()
         Me.MarkAsOld()
     End Sub
@@ -258,7 +258,7 @@ Public Class Tree
     ''' </summary>
     Private Function NextDefaultNumber() As String
         Dim _next As String = "0"
-        For Each treeRecord In TreePlotFolio.TreeList
+        For Each treeRecord In _PlotFolio.TreeList
             If treeRecord.TreeNumber.Contains("<") AndAlso treeRecord.TreeNumber.Contains(">") Then
                 If Val(treeRecord.TreeNumber.Substring(1, treeRecord.TreeNumber.Length - 2)) > Val(_next) Then
                     _next = treeRecord.TreeNumber.Substring(1, treeRecord.TreeNumber.Length - 2)

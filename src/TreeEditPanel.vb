@@ -181,7 +181,7 @@ Public Class TreeEditPresenter
     ''' The Save and Cancel menu items are shared by all panels. This flag keeps a second activation
     ''' from attaching the handlers again, which would run a save twice per click.
     ''' </summary>
-    Private _DataMenuHandersSet As Boolean = False
+    Private _DataMenuHandlersSet As Boolean = False
     Private _Folio As PlotFolio = Nothing
     Private WithEvents _Tree As Tree = Nothing
     Private _AccumulatedControlHeight As Integer = 0 ' save control height from building ccollection
@@ -305,22 +305,22 @@ Public Class TreeEditPresenter
     End Sub
 
     Private Sub AddPanelDataMenuHandlers()
-        If Not _DataMenuHandersSet Then
+        If Not _DataMenuHandlersSet Then
             Dim save As MenuItem = DirectCast(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
             Dim cancel As MenuItem = DirectCast(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
             AddHandler save.Click, AddressOf OnSaveMenuItemClicked
             AddHandler cancel.Click, AddressOf OnCancelMenuItemClicked
-            _DataMenuHandersSet = True
+            _DataMenuHandlersSet = True
         End If
     End Sub
 
     Private Sub RemovePanelDataMenuHandlers()
-        If _DataMenuHandersSet Then
+        If _DataMenuHandlersSet Then
             Dim save As MenuItem = DirectCast(AppController.GetUISiteByName(Constants.AppMenuItems.SaveMenuItem), MenuItem)
             Dim cancel As MenuItem = DirectCast(AppController.GetUISiteByName(Constants.AppMenuItems.CancelMenuItem), MenuItem)
             RemoveHandler save.Click, AddressOf OnSaveMenuItemClicked
             RemoveHandler cancel.Click, AddressOf OnCancelMenuItemClicked
-            _DataMenuHandersSet = False
+            _DataMenuHandlersSet = False
         End If
     End Sub
 

@@ -420,16 +420,16 @@ Namespace ErrorChecking
             Private mPeriodPropertyName As String
             Public ReadOnly Property TrackingType() As TreeTrackingType
                 Get
-                    Return ArgTreeTrackingType
+                    Return _TrackingType
                 End Get
             End Property
-            Private ArgTreeTrackingType As TreeTrackingType
+            Private _TrackingType As TreeTrackingType
 
             Public Sub New(ByRef propertyname As String, ByVal fieldvalues As Dictionary(Of String, String), ByVal periodpropertyname As String, ByVal treetrackingtype As TreeTrackingType)
                 MyBase.New(propertyname)
                 _FieldValueList = fieldvalues
                 mPeriodPropertyName = periodpropertyname
-                ArgTreeTrackingType = treetrackingtype
+                _TrackingType = treetrackingtype
             End Sub
 
             Public Overrides Function ToString() As String
