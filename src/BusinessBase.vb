@@ -83,14 +83,10 @@ Public Class BusinessBase
     'meant to be called directly, instead the child classes should call this routine
     'when they create their property list.
     Protected Sub LoadProperties(ByVal datalist As Generic.Dictionary(Of String, String), ByVal propertylist As Generic.Dictionary(Of String, String))
-        Dim name As String = String.Empty
-        Dim value As String = String.Empty
         ' Adding a key that propertylist already holds throws, so each list can be loaded only
         ' once.
         For Each key As String In datalist.Keys
-            name = key
-            value = datalist.Item(key)
-            propertylist.Add(name, value)
+            propertylist.Add(key, datalist.Item(key))
         Next
     End Sub
 
@@ -162,11 +158,8 @@ Public Class BusinessBase
         ' Run this after loading or saving so that PropertiesAreDirty compares against the current
         ' values.
         _PropertiesListCopy.Clear()
-        Dim key As String = String.Empty
-        Dim value As String = String.Empty
-        For Each key In _PropertiesList.Keys
-            value = _PropertiesList.Item(key)
-            _PropertiesListCopy.Add(key, value)
+        For Each key As String In _PropertiesList.Keys
+            _PropertiesListCopy.Add(key, _PropertiesList.Item(key))
         Next
     End Sub
 

@@ -161,7 +161,7 @@ Public Class FieldCodeProvider
 
                 ' Mid is 1-based, so this reads columns 7-10. Val turns a blank or non-numeric
                 ' field into 0, so such lines all share field number 0.
-                Dim recordValue As Integer = CInt((Val(RTrim(Mid(inLine, 7, 4)))))
+                Dim recordValue As Integer = CInt(Val(RTrim(Mid(inLine, 7, 4))))
                 ' Substring is 0-based, so this reads columns 52-61, and the next two read
                 ' 62-65 and 66-69. Every line, even one that only adds a code, must be at
                 ' least 69 characters, or Substring throws.

@@ -307,10 +307,10 @@ Public Class PanelPresenterBase
 			If TypeOf ctrl Is DateTimePicker Then
 				' The round trip goes through a culture-formatted date string and back through
 				' CDate.
-				dataobject.SetProperty(DirectCast(ctrl, DateTimePicker).Name, CStr(DirectCast(ctrl, DateTimePicker).Value))
+				dataobject.SetProperty(ctrl.Name, CStr(DirectCast(ctrl, DateTimePicker).Value))
 				DirectCast(ctrl, DateTimePicker).Value = CDate(dataobject.GetProperty(ctrl.Name))
 			ElseIf TypeOf ctrl Is NumericUpDown Then
-				dataobject.SetProperty(DirectCast(ctrl, NumericUpDown).Name, CStr(DirectCast(ctrl, NumericUpDown).Value))
+				dataobject.SetProperty(ctrl.Name, CStr(DirectCast(ctrl, NumericUpDown).Value))
 				DirectCast(ctrl, NumericUpDown).Value = CDec(dataobject.GetProperty(ctrl.Name))
 			End If
 		End If
@@ -418,7 +418,7 @@ Public Class PanelPresenterBase
 					ctrl.BackColor = _DefaultErrorColor
 					' Inverted colours: error text is drawn in the default back color.
 					ctrl.ForeColor = _DefaultBackColor
-					statusbar.Text = String.Format("{0}", errorcheck.Description)
+					statusbar.Text = errorcheck.Description
 					Exit For
 				Else
 					ctrl.BackColor = _DefaultBackColor
@@ -460,12 +460,9 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Sub OnDefaultMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs)
-		Dim mi As MenuItem = CType(sender, MenuItem)
-		Dim text As String = mi.Text
-
 		' Dispatches on the caption, so these strings must match the ones set in
 		' SetupDefaultLeftMenu and SetupDefaultRightMenu.
-		Select Case text
+		Select Case CType(sender, MenuItem).Text
 			Case Constants.AppMenuItems.ExitMenuItem
 				' ContainingWorkspace must be set before Exit is chosen.
 				ContainingWorkspace.Remove(Me.View)

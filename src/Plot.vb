@@ -52,8 +52,7 @@ Partial Public Class Plot
 	End Sub
 
 	Public Shared Function NewPlot(ByVal plotfolio As PlotFolio, ByVal controller As ApplicationController) As Plot
-		Dim plotItem As Plot = New Plot(plotfolio, controller)
-		Return plotItem
+		Return New Plot(plotfolio, controller)
 	End Function
 
 	Public Shared Function GetPlot(ByVal plotfolio As PlotFolio, ByVal plotfilepath As String, ByVal controller As ApplicationController) As Plot

@@ -131,11 +131,8 @@ Public Class PlotDataProvider : Implements IDisposable
 
     Private Function ReadLine(ByVal linenumber As Integer, ByVal linetype As RecordType) As Dictionary(Of String, String)
         Dim line As String
-        Dim indx As Integer
         Dim record() As String
 
-        indx = Integer.MinValue
-        line = String.Empty
         Dim datavalue As New Dictionary(Of String, String)
 
         ' linenumber is the zero-based key assigned in LoadFileRecords, and the error messages
@@ -272,8 +269,8 @@ Public Class PlotDataProvider : Implements IDisposable
         End Select
 
         Dim newchar As Char = " "c
-        Dim rchar As Char = Chr(13)
-        Dim nchar As Char = Chr(10)
+        Dim rchar As Char = ControlChars.Cr
+        Dim nchar As Char = ControlChars.Lf
 
         ' Line breaks inside values become spaces because the file is read back one line per
         ' record, and an embedded break would split one record into two.
@@ -335,8 +332,8 @@ Public Class PlotDataProvider : Implements IDisposable
         Next
         newrecord = newrecord.Remove(newrecord.Length - 1, 1)
         Dim newchar As Char = " "c
-        Dim rchar As Char = Chr(13)
-        Dim nchar As Char = Chr(10)
+        Dim rchar As Char = ControlChars.Cr
+        Dim nchar As Char = ControlChars.Lf
         newrecord = newrecord.Replace(rchar, newchar)
         newrecord = newrecord.Replace(nchar, newchar)
         ' The in-memory copy is updated before the write, so later reads return the new values
@@ -388,9 +385,7 @@ Public Class PlotDataProvider : Implements IDisposable
     End Sub
 
     Private Sub LoadFileRecords()
-        Dim treerecords As New SortedList(Of Integer, String)
         Dim recordcount As Integer
-        Dim recordindex As New Dictionary(Of String, Integer)
 
         recordcount = 0
 
@@ -426,7 +421,7 @@ Public Class PlotDataProvider : Implements IDisposable
             Else
                 ' An empty file is rejected, because the header and measurement lines are read by
                 ' fixed position.
-                Throw New PlotDataProviderException(String.Format("Plot file contains no data"))
+                Throw New PlotDataProviderException("Plot file contains no data")
             End If
         End Using
     End Sub
@@ -448,7 +443,7 @@ Public Class PlotDataProvider : Implements IDisposable
             ' not check that the number is a defined member.
             returnvalue = CInt(dataline(0))
         Catch ex As Exception
-            Throw New PlotDataProviderException(String.Format("Invalid record type on data line"), ex)
+            Throw New PlotDataProviderException("Invalid record type on data line", ex)
         End Try
         Return CType(returnvalue, RecordType)
     End Function

@@ -79,7 +79,7 @@ Public Class PlotListPresenter
 
     Dim MainStatusBar As StatusBar = CType(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
     ' Focus moves to the list so it receives key input straight away.
-    CType(View, PlotListPanel)._DocumentList.Focus()
+    _View._DocumentList.Focus()
     MainStatusBar.Text = "Tap a plot file from list to continue"
 
     SetupMainMenu()

@@ -82,12 +82,12 @@ Public Class PlotMainPresenter
 
     Public Overrides Sub OnPanelActivated()
         MyBase.OnPanelActivated()
-        CType(View, PlotMainPanel).Focus()
+        _View.Focus()
     End Sub
 
     Public Overrides Sub OnPanelRemoved()
         MyBase.OnPanelRemoved()
-        CType(View, PlotMainPanel).PlotMainWorkSpace.Clear()
+        _View.PlotMainWorkSpace.Clear()
         AppController.Items.Remove(Constants.AppInfoItems.PlotData)
         AppController.UISites.Remove(Constants.UISiteItems.UnsavedLabel)
         AppController.UISites.Remove(Constants.AppMenuItems.SaveMenuItem)
@@ -100,13 +100,9 @@ Public Class PlotMainPresenter
 #Region " Event handlers "
 
     Protected Overrides Sub OnMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim MainPanel As PlotMainPanel = CType(View, PlotMainPanel)
-
         ' Items are matched by their text, so the menu text constants must stay distinct, and any
         ' other text is ignored.
-        Dim ClickedItemText As String = CType(sender, MenuItem).Text
-
-        Select Case ClickedItemText
+        Select Case CType(sender, MenuItem).Text
             Case ClosePlotMenuText
                 ' OK saves every page and closes. Cancel, the default button, leaves the plot open
                 ' with its edits.
@@ -139,32 +135,30 @@ Public Class PlotMainPresenter
 #Region " Private methods "
 
     Private Sub SetupMainPanels()
-        Dim mainpanel As PlotMainPanel = CType(View, PlotMainPanel)
-
         ' Pages are added in this order, one for each installed module only.
         If AppController.AppModules.ContainsKey(RecordType.PlotHeader) Then
             _plotSummaryView = New PlotSummaryPanel(AppController, _PlotFolio)
-            mainpanel.PlotMainWorkSpace.Add(_plotSummaryView, DockStyle.Fill)
+            _View.PlotMainWorkSpace.Add(_plotSummaryView, DockStyle.Fill)
         End If
 
         If AppController.AppModules.ContainsKey(RecordType.PlotMeasurement) Then
             _plotDetailsView = New PlotDetailsPanel(AppController, _PlotFolio)
-            mainpanel.PlotMainWorkSpace.Add(_plotDetailsView, DockStyle.Fill)
+            _View.PlotMainWorkSpace.Add(_plotDetailsView, DockStyle.Fill)
         End If
 
         If AppController.AppModules.ContainsKey(RecordType.Tree) Then
             _plotTreesView = New PlotTreesPanel(AppController, _PlotFolio)
-            mainpanel.PlotMainWorkSpace.Add(_plotTreesView, DockStyle.Fill)
+            _View.PlotMainWorkSpace.Add(_plotTreesView, DockStyle.Fill)
         End If
 
         If AppController.AppModules.ContainsKey(RecordType.Regen) Then
             _plotRegenView = New PlotRegenPanel(AppController, _PlotFolio)
-            mainpanel.PlotMainWorkSpace.Add(_plotRegenView, DockStyle.Fill)
+            _View.PlotMainWorkSpace.Add(_plotRegenView, DockStyle.Fill)
         End If
 
         If AppController.AppModules.ContainsKey(RecordType.Fuel) Then
             _plotFuelsView = New PlotFuelsPanel(AppController, _PlotFolio)
-            mainpanel.PlotMainWorkSpace.Add(_plotFuelsView, DockStyle.Fill)
+            _View.PlotMainWorkSpace.Add(_plotFuelsView, DockStyle.Fill)
         End If
     End Sub
 

@@ -31,8 +31,7 @@ Public Class PlotRegenListItem
     ''' Nothing throws at obj.GetType().
     ''' </summary>
     Public Overrides Function Equals(obj As Object) As Boolean
-        Dim tempKey As Object = Me.RegenKey
-        Return Me.GetType().Equals(obj.GetType()) AndAlso (tempKey IsNot Nothing) AndAlso (CType(obj, PlotRegenListItem).RegenKey).Equals(tempKey)
+        Return Me.GetType().Equals(obj.GetType()) AndAlso (Me.RegenKey IsNot Nothing) AndAlso CType(obj, PlotRegenListItem).RegenKey.Equals(Me.RegenKey)
     End Function
 
     Friend Sub New(controller As ApplicationController, data As Generic.Dictionary(Of String, String))

@@ -335,7 +335,6 @@ Public Class PlotRegenPresenter
     ''' Fills the list with regens of one type. Width is derived from the longest description.
     ''' </summary>
     Public Sub LoadListView(ByVal typeofregen As RegenType)
-        Dim dict As Dictionary(Of String, Dictionary(Of String, String)) = AppController.GetFieldCodeProvider.RegenListCodes
         Dim maxwidth As Integer = 0
         Dim multiplier As Integer = 1
         Dim match As Boolean = False
@@ -355,12 +354,12 @@ Public Class PlotRegenPresenter
 
             If match Then
                 Dim listitem As New ListViewItem(item.RegenKey)
-                Dim sub2 As String = String.Format("{0}", item.Description)
-                listitem.SubItems.Add(sub2)
+                Dim description As String = item.Description
+                listitem.SubItems.Add(description)
                 listitem.Tag = item 'pass the data item along with the listview item so we can find the associated regen file by its filename.
                 ' The width is counted in characters.
-                If sub2.Length > maxwidth Then
-                    maxwidth = sub2.Length
+                If description.Length > maxwidth Then
+                    maxwidth = description.Length
                 End If
                 _View.RegenListView.Items.Add(listitem)
             End If

@@ -66,8 +66,8 @@ Public Class PlotSummaryEditPresenter
     #Region "Event Handlers"
     Private Sub _View_PanelActivated(ByVal sender As Object, ByVal e As EventArgs) Handles _View.PanelActivated
         MyBase.OnPanelActivated()
-        CType(sender, PlotSummaryEditPanel).Height = _AccumulatedControlHeight
-        CType(sender, PlotSummaryEditPanel).Width = CType(ContainingWorkspace, WorkSpace).ClientSize.Width
+        _View.Height = _AccumulatedControlHeight
+        _View.Width = CType(ContainingWorkspace, WorkSpace).ClientSize.Width
         ' Save and Cancel are hooked on activation and unhooked on deactivation, so they act only
         ' on the shown panel.
         AddPanelDataMenuHandlers()

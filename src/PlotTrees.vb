@@ -9,25 +9,23 @@ Public Class PlotTrees
     ''' must match exactly.
     ''' </summary>
     Public Function ContainsKey(ByVal key As String) As Boolean
-        ContainsKey = False
         For Each t As PlotTreesItem In Me
             If t.TreeKey.Equals(key) Then
-                ContainsKey = True
-                Return ContainsKey
+                Return True
             End If
         Next t
+        Return False
     End Function
     ''' <summary>
     ''' Returns Nothing when no tree has the key.
     ''' </summary>
     Public Function ItemByKey(ByVal key As String) As PlotTreesItem
-        ItemByKey = Nothing
         For Each t As PlotTreesItem In Me
             If t.TreeKey.Equals(key) Then
-                ItemByKey = t
-                Return ItemByKey
+                Return t
             End If
         Next t
+        Return Nothing
     End Function
 
     ''' <summary>

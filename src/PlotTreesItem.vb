@@ -23,8 +23,7 @@ Public Class PlotTreesItem
     ''' other fields hold. An obj of Nothing throws at obj.GetType().
     ''' </summary>
     Public Overrides Function Equals(obj As Object) As Boolean
-        Dim tempKey As Object = Me.TreeKey
-        Return Me.GetType().Equals(obj.GetType()) AndAlso (tempKey IsNot Nothing) AndAlso (CType(obj, PlotTreesItem).TreeKey).Equals(tempKey)
+        Return Me.GetType().Equals(obj.GetType()) AndAlso (Me.TreeKey IsNot Nothing) AndAlso CType(obj, PlotTreesItem).TreeKey.Equals(Me.TreeKey)
     End Function
 
     Public ReadOnly Property TreeNumber As String

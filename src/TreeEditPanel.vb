@@ -241,10 +241,8 @@ Public Class TreeEditPresenter
     ''' </summary>
     Protected Overrides Sub OnCancelMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs)
         MyBase.OnMenuItemClicked(sender, e)
-        Dim result As Windows.Forms.DialogResult = _
-            MessageBox.Show("Cancel changes since last save?", "Cancel Changes", _
-                            System.Windows.Forms.MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2)
-        If result = Windows.Forms.DialogResult.Yes Then
+        If MessageBox.Show("Cancel changes since last save?", "Cancel Changes", _
+                            System.Windows.Forms.MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
             'View via reInitializefrom folio's copy and notify.
             UpdateView()
         End If
@@ -282,7 +280,7 @@ Public Class TreeEditPresenter
     Private Sub OnTaperTextBox_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         'Save status bar text for later restoration
         Dim sb As StatusBar = DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
-        _OrigStatusBarText = DirectCast(AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar).Text
+        _OrigStatusBarText = sb.Text
         sb.Text = String.Format("Calculated Taper Diameter is {0}", _Tree.TaperDiameter)
     End Sub
 

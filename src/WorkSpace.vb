@@ -44,7 +44,6 @@ Public Class WorkSpace
     End Sub
 
     Public Sub Remove(ByVal item As IWorkPanel) Implements IWorkSpace.Remove
-        Dim index As Integer = 0
         Dim newItem As IWorkPanel = Nothing
 
         'remove from dictionary
@@ -67,8 +66,7 @@ Public Class WorkSpace
         'which should never happen in this implementation for now
         If Me.Controls.Count > 0 Then
             'start at the front with the last-focused panel, which BringToFront put at index 0
-            index = 0
-            newItem = CType(Me.Controls.Item(index), IWorkPanel)
+            newItem = CType(Me.Controls.Item(0), IWorkPanel)
         Else
             'set current panel to empty state
             _CurrentPanel = Nothing
