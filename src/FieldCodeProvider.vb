@@ -161,16 +161,16 @@ Public Class FieldCodeProvider
 
                 ' Mid is 1-based, so this reads columns 7-10. Val turns a blank or non-numeric
                 ' field into 0, so such lines all share field number 0.
-                Dim recordValue As Integer = CInt(Val(RTrim(Mid(inLine, 7, 4))))
+                Dim fieldNumber As Integer = CInt(Val(RTrim(Mid(inLine, 7, 4))))
                 ' Substring is 0-based, so this reads columns 52-61, and the next two read
                 ' 62-65 and 66-69. Every line, even one that only adds a code, must be at
                 ' least 69 characters, or Substring throws.
                 Dim fieldName As String = inLine.Substring(51, 10).TrimEnd      '10
-                ' CInt rejects a blank column or length field, so both must hold digits on
+                ' CInt rejects a blank control type or lock field, so both must hold digits on
                 ' every line.
-                Dim nextCol As Integer = CInt(inLine.Substring(61, 4).TrimStart())          '4
-                Dim length As Integer = CInt(inLine.Substring(65, 4).TrimStart())           '4
-                Dim controlDef As New ControlDefinition(nextCol, length, fieldName)
+                Dim ctrlType As Integer = CInt(inLine.Substring(61, 4).TrimStart())          '4
+                Dim ctrlLock As Integer = CInt(inLine.Substring(65, 4).TrimStart())           '4
+                Dim controlDef As New ControlDefinition(ctrlType, ctrlLock, fieldName)
 
                 ' Columns 11-16 hold the code and columns 19-51 its description. A blank code
                 ' means the line only defines a field.
@@ -183,8 +183,8 @@ Public Class FieldCodeProvider
                         ' The first line for a field number fixes its definition. Later lines
                         ' with the same number only add codes, and their name and columns are
                         ' ignored for the definition.
-                        If Not (_PlotHeaderDataFieldList.ContainsKey(recordValue)) Then
-                            _PlotHeaderDataFieldList.Add(recordValue, New FieldDataDefinition(fieldName, "", controlDef))
+                        If Not (_PlotHeaderDataFieldList.ContainsKey(fieldNumber)) Then
+                            _PlotHeaderDataFieldList.Add(fieldNumber, New FieldDataDefinition(fieldName, "", controlDef))
                         End If
                         If (Not String.IsNullOrEmpty(codeValue)) Then
                             ' Code lists are keyed by field name, not field number, so two
@@ -200,8 +200,8 @@ Public Class FieldCodeProvider
                         End If
                     '------  Plot Measurement Code Lists ------------------------------------------
                     Case 1
-                        If Not (_PlotDataFieldList.ContainsKey(recordValue)) Then
-                            _PlotDataFieldList.Add(recordValue, New FieldDataDefinition(fieldName, "", controlDef))
+                        If Not (_PlotDataFieldList.ContainsKey(fieldNumber)) Then
+                            _PlotDataFieldList.Add(fieldNumber, New FieldDataDefinition(fieldName, "", controlDef))
                         End If
                         If (Not (String.IsNullOrEmpty(codeValue))) Then
                             If Not (_PlotListCodes.ContainsKey(fieldName)) Then _PlotListCodes.Add(fieldName, New Dictionary(Of String, String))
@@ -214,8 +214,8 @@ Public Class FieldCodeProvider
                         End If
                     Case 2
                         '------  Tree Measurement Code Lists ------------------------------------------
-                        If Not (_TreeDataFieldList.ContainsKey(recordValue)) Then
-                            _TreeDataFieldList.Add(recordValue, New FieldDataDefinition(fieldName, "", controlDef))
+                        If Not (_TreeDataFieldList.ContainsKey(fieldNumber)) Then
+                            _TreeDataFieldList.Add(fieldNumber, New FieldDataDefinition(fieldName, "", controlDef))
                         End If
                         If (Not String.IsNullOrEmpty(codeValue)) Then
                             If Not (_TreeListCodes.ContainsKey(fieldName)) Then _TreeListCodes.Add(fieldName, New Dictionary(Of String, String))
@@ -228,8 +228,8 @@ Public Class FieldCodeProvider
                         End If
                     '------  Regen Code Lists ------------------------------------------
                     Case 3
-                        If Not (_RegenDataFieldList.ContainsKey(recordValue)) Then
-                            _RegenDataFieldList.Add(recordValue, New FieldDataDefinition(fieldName, "", controlDef))
+                        If Not (_RegenDataFieldList.ContainsKey(fieldNumber)) Then
+                            _RegenDataFieldList.Add(fieldNumber, New FieldDataDefinition(fieldName, "", controlDef))
                         End If
                         If (Not String.IsNullOrEmpty(codeValue)) Then
                             If Not (_RegenListCodes.ContainsKey(fieldName)) Then _RegenListCodes.Add(fieldName, New Dictionary(Of String, String))
@@ -242,8 +242,8 @@ Public Class FieldCodeProvider
                         End If
                     '------  Fuel Code Lists ------------------------------------------
                     Case 4
-                        If Not (_FuelDataFieldList.ContainsKey(recordValue)) Then
-                            _FuelDataFieldList.Add(recordValue, New FieldDataDefinition(fieldName, "", controlDef))
+                        If Not (_FuelDataFieldList.ContainsKey(fieldNumber)) Then
+                            _FuelDataFieldList.Add(fieldNumber, New FieldDataDefinition(fieldName, "", controlDef))
                         End If
                         If (Not String.IsNullOrEmpty(codeValue)) Then
                             If Not (_FuelListCodes.ContainsKey(fieldName)) Then _FuelListCodes.Add(fieldName, New Dictionary(Of String, String))

@@ -99,33 +99,33 @@ Public Class Tree
     End Function
 
     ''' <summary>
-    ''' Builds the tree numbers seen in this tree's period (Testing) and the numbers seen more
-    ''' than once (TestingDuplication). Periods are compared as exact strings.
+    ''' Builds the tree numbers seen in this tree's period (PeriodNumbers) and the numbers seen
+    ''' more than once (DuplicatedNumbers). Periods are compared as exact strings.
     ''' </summary>
     Private Function SingleOccuranceOfTreeNumber(target As Object, e As ErrorCheckArgs) As Boolean
         SingleOccuranceOfTreeNumber = True
 
-        Dim Testing As New System.Collections.Generic.List(Of String)
-        Dim TestingDuplication As New System.Collections.Generic.List(Of String)
+        Dim PeriodNumbers As New System.Collections.Generic.List(Of String)
+        Dim DuplicatedNumbers As New System.Collections.Generic.List(Of String)
 
         Dim tmpval As String = CType(target, Tree).GetProperty(e.FieldName)
         Dim tmpPeriod As String = CType(target, Tree).GetProperty(Constants.TreeFieldNameConstants.TreePeriod)
         For Each plotTree In Me._PlotFolio.TreeList
             If plotTree.TreePeriod.Equals(tmpPeriod) Then
-                If Not Testing.Contains(plotTree.TreeNumber) Then
-                    Testing.Add(plotTree.TreeNumber)
-                ElseIf Not TestingDuplication.Contains(plotTree.TreeNumber) Then
-                    TestingDuplication.Add(plotTree.TreeNumber)
+                If Not PeriodNumbers.Contains(plotTree.TreeNumber) Then
+                    PeriodNumbers.Add(plotTree.TreeNumber)
+                ElseIf Not DuplicatedNumbers.Contains(plotTree.TreeNumber) Then
+                    DuplicatedNumbers.Add(plotTree.TreeNumber)
                 End If
             End If
         Next
 
         ' Outside loading, any match in the period fails. During loading, a single match is
         ' allowed and only a number listed twice or more fails.
-        If _IsLoading = False AndAlso Testing.Contains(tmpval) Then
+        If _IsLoading = False AndAlso PeriodNumbers.Contains(tmpval) Then
             SingleOccuranceOfTreeNumber = False
             e.Description = String.Format("Tree number {0} already exists.", tmpval)
-        ElseIf TestingDuplication.Contains(tmpval) Then
+        ElseIf DuplicatedNumbers.Contains(tmpval) Then
             SingleOccuranceOfTreeNumber = False
             e.Description = String.Format("Tree {0} is duplicated in period {1}.", tmpval, tmpPeriod)
         End If
@@ -257,20 +257,20 @@ Public Class Tree
     ''' For example, ["7", "&lt;3&gt;"] gives "8", and an empty list gives "1".
     ''' </summary>
     Private Function NextDefaultNumber() As String
-        Dim _next As String = "0"
+        Dim nextnumber As String = "0"
         For Each treeRecord In _PlotFolio.TreeList
             If treeRecord.TreeNumber.Contains("<") AndAlso treeRecord.TreeNumber.Contains(">") Then
-                If Val(treeRecord.TreeNumber.Substring(1, treeRecord.TreeNumber.Length - 2)) > Val(_next) Then
-                    _next = treeRecord.TreeNumber.Substring(1, treeRecord.TreeNumber.Length - 2)
+                If Val(treeRecord.TreeNumber.Substring(1, treeRecord.TreeNumber.Length - 2)) > Val(nextnumber) Then
+                    nextnumber = treeRecord.TreeNumber.Substring(1, treeRecord.TreeNumber.Length - 2)
                 End If
             Else
-                _next = treeRecord.TreeNumber.ToString
+                nextnumber = treeRecord.TreeNumber.ToString
             End If
 
         Next
         ' CInt throws if the final value is not numeric.
-        _next = (CInt(_next) + 1).ToString
-        Return _next
+        nextnumber = (CInt(nextnumber) + 1).ToString
+        Return nextnumber
     End Function
 
 #End Region

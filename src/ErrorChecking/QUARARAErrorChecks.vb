@@ -69,12 +69,12 @@ Namespace ErrorChecking
             Dim BrokenRule As Boolean = False
             Dim args As IntegerInListRuleArgs = CType(e, IntegerInListRuleArgs)
             Dim values As Dictionary(Of String, String) = args.FieldValueList
-            Dim ClassCodes As Dictionary(Of String, Dictionary(Of String, String)) = args.ListCodes
+            Dim CodeLists As Dictionary(Of String, Dictionary(Of String, String)) = args.ListCodes
             Dim Value As String = values(e.FieldName)
             ' ContainsKey throws ArgumentNullException when the value is Nothing. Catching it
             ' makes a missing value count as broken.
             Try
-                BrokenRule = Not ClassCodes(e.FieldName).ContainsKey(Value)
+                BrokenRule = Not CodeLists(e.FieldName).ContainsKey(Value)
             Catch ex As ArgumentNullException
                 BrokenRule = True
             End Try
@@ -248,12 +248,12 @@ Namespace ErrorChecking
         End Function
 
         ''' <summary>
-        ''' In this function BrokenRule is True when the transition is accepted, and it is returned
-        ''' as is. It starts True, so the check passes for an empty tree list, no earlier period, a
-        ''' blank current code, or a code missing from the tables below.
+        ''' Accepted is True when the transition is accepted, and it is returned as is. It starts
+        ''' True, so the check passes for an empty tree list, no earlier period, a blank current
+        ''' code, or a code missing from the tables below.
         ''' </summary>
         Public Function TreeTrackingTrend(target As Object, e As ErrorCheckArgs) As Boolean
-            Dim BrokenRule As Boolean = True
+            Dim Accepted As Boolean = True
             If DirectCast(target, Tree).PlotFolio.TreeList.Count > 0 Then
                 Dim TreeHistory As New SortedList(Of String, String)
                 Dim args As TreeTrackingTrendRuleArgs = CType(e, TreeTrackingTrendRuleArgs)
@@ -298,56 +298,56 @@ Namespace ErrorChecking
                                 Select Case CurrentCode
                                     Case 0 'ND,NS - Not Detected, Not Sampled
                                         ' Passes only when the prior code is 0 or blank.
-                                        BrokenRule = (PriorCode < 1)
+                                        Accepted = (PriorCode < 1)
                                     Case 1, 2, 3, 4, 6 'AL - Alive
-                                        BrokenRule = PriorCode.Equals(0)
+                                        Accepted = PriorCode.Equals(0)
                                     Case 5 'DTC - Dead to check
-                                        BrokenRule = PriorCode.Equals(-1)
+                                        Accepted = PriorCode.Equals(-1)
                                     Case 7 'DBF - Dead, breakage fallen
-                                        BrokenRule = {2, 3, 4}.Contains(PriorCode)
+                                        Accepted = {2, 3, 4}.Contains(PriorCode)
                                     Case 8 'DMCF - Dead, measurable cull fallen
-                                        BrokenRule = PriorCode.Equals(1)
+                                        Accepted = PriorCode.Equals(1)
                                     Case 9 'AMF - Alive, merch to frass
-                                        BrokenRule = {0, 1, 2, 3, 4, 9}.Contains(PriorCode)
+                                        Accepted = {0, 1, 2, 3, 4, 9}.Contains(PriorCode)
                                 End Select
                             Case TreeTrackingType.Class
                                 Select Case CurrentCode
                                     Case 0 'ND,NS - Not Detected, Not Sampled
-                                        BrokenRule = {5, 6, 7, 8}.Contains(PriorCode)
+                                        Accepted = {5, 6, 7, 8}.Contains(PriorCode)
                                     Case 1, 2 'AM,DMC,DM - Alive Merch, Dead Merch Cull, Dead Merch
-                                        BrokenRule = {-1, 1, 2}.Contains(PriorCode)
+                                        Accepted = {-1, 1, 2}.Contains(PriorCode)
                                     Case 3 'DMF - Dead Merch Fine
-                                        BrokenRule = {1, 2, 3, 9}.Contains(PriorCode)
+                                        Accepted = {1, 2, 3, 9}.Contains(PriorCode)
                                     Case 4, 5, 6, 8 'LBC-, LBC+, LBCT, LBR - Live Broken Top changes
-                                        BrokenRule = {1, 2, 3, 4, 9}.Contains(PriorCode)
+                                        Accepted = {1, 2, 3, 4, 9}.Contains(PriorCode)
                                     Case 7 'LC - Live Cull
-                                        BrokenRule = {1, 2, 9}.Contains(PriorCode)
+                                        Accepted = {1, 2, 9}.Contains(PriorCode)
                                     Case 9 'AMF - Alive Merch to Frass
-                                        BrokenRule = {-1, 1, 2, 9}.Contains(PriorCode)
+                                        Accepted = {-1, 1, 2, 9}.Contains(PriorCode)
                                     Case 10 'PS - Survey Problem
-                                        BrokenRule = {-1, 0, 1, 2, 9}.Contains(PriorCode)
+                                        Accepted = {-1, 0, 1, 2, 9}.Contains(PriorCode)
                                     Case 99 'Missing
-                                        BrokenRule = {1, 2, 3, 4, 5, 6, 7, 8, 9}.Contains(PriorCode)
+                                        Accepted = {1, 2, 3, 4, 5, 6, 7, 8, 9}.Contains(PriorCode)
                                 End Select
                             Case TreeTrackingType.Status
                                 Select Case CurrentCode
                                     Case 1 'DB - Dead Member Breakage, DM - Dead Member
-                                        BrokenRule = {-1, 1}.Contains(PriorCode)
+                                        Accepted = {-1, 1}.Contains(PriorCode)
                                     Case 2 'DC - Dead Member Cull
-                                        BrokenRule = {-1, 1, 2}.Contains(PriorCode)
+                                        Accepted = {-1, 1, 2}.Contains(PriorCode)
                                     Case 3, 4, 5 'DBC+, DBC-, DBCT - Dead Member Broken Top
-                                        BrokenRule = {-1, 1, 2, 3}.Contains(PriorCode)
+                                        Accepted = {-1, 1, 2, 3}.Contains(PriorCode)
                                 End Select
                         End Select
                     End If
                     ' The description is set only on failure. With current 0 and prior 5 under
                     ' History, it reads "0 cannot be after previous <field> of 5".
-                    If Not BrokenRule Then
+                    If Not Accepted Then
                         e.Description = String.Format("{0} cannot be after previous {2} of {1}", CurrentCode.ToString, PriorCode.ToString, e.FieldName)
                     End If
                 End If
             End If
-            Return BrokenRule
+            Return Accepted
         End Function
 
         ''' <summary>
