@@ -372,14 +372,14 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Overridable Sub AddPanelDataMenus(ByVal menu As MenuItem)
-		Dim besavedmi As MenuItem = CType(AppController.GetUISiteByName(SaveMenuTitle), MenuItem)
-		Dim becancelmi As MenuItem = CType(AppController.GetUISiteByName(CancelMenuTitle), MenuItem)
+		Dim savemi As MenuItem = CType(AppController.GetUISiteByName(SaveMenuTitle), MenuItem)
+		Dim cancelmi As MenuItem = CType(AppController.GetUISiteByName(CancelMenuTitle), MenuItem)
 
 		' add save and cancel menu items
-		besavedmi.Text = SaveMenuTitle
-		menu.MenuItems.Add(besavedmi)
-		becancelmi.Text = CancelMenuTitle
-		menu.MenuItems.Add(becancelmi)
+		savemi.Text = SaveMenuTitle
+		menu.MenuItems.Add(savemi)
+		cancelmi.Text = CancelMenuTitle
+		menu.MenuItems.Add(cancelmi)
 	End Sub
 
 	Protected Overridable Sub RemovePanelDataMenus()
@@ -398,11 +398,11 @@ Public Class PanelPresenterBase
 
 	Protected Overridable Sub EnablePanelDataMenus(ByVal enable As Boolean)
 
-		Dim besavedmi As MenuItem = CType(AppController.GetUISiteByName(SaveMenuTitle), MenuItem)
-		Dim becancelmi As MenuItem = CType(AppController.GetUISiteByName(CancelMenuTitle), MenuItem)
+		Dim savemi As MenuItem = CType(AppController.GetUISiteByName(SaveMenuTitle), MenuItem)
+		Dim cancelmi As MenuItem = CType(AppController.GetUISiteByName(CancelMenuTitle), MenuItem)
 
-		besavedmi.Enabled = enable
-		becancelmi.Enabled = enable
+		savemi.Enabled = enable
+		cancelmi.Enabled = enable
 
 	End Sub
 
@@ -478,8 +478,6 @@ Public Class PanelPresenterBase
 	End Sub
 
 	Protected Overridable Sub OnPropertyChanged(ByVal sender As Object, ByVal e As System.ComponentModel.PropertyChangedEventArgs)
-		Dim statusbar As StatusBar = CType(Me.AppController.GetUISiteByName(Constants.UISiteItems.MainStatusBar), StatusBar)
-
 		' Acts on the first control whose Name equals the changed property name.
 		For Each ctrl As Control In DirectCast(Me.View, Control).Controls
 			If ctrl.Name.Equals(e.PropertyName) Then

@@ -102,26 +102,26 @@ Public Class PlotDetailsPresenter
   End Sub
 
   Private Sub AddAsMenuItem()
-    Dim MainMenu As System.Windows.Forms.MenuItem
+    Dim RightMenu As System.Windows.Forms.MenuItem
     Dim WorkItem As System.Windows.Forms.MenuItem
 
-    MainMenu = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
+    RightMenu = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
     WorkItem = New System.Windows.Forms.MenuItem()
     WorkItem.Text = View.PanelTitle
-    MainMenu.MenuItems.Add(WorkItem)
+    RightMenu.MenuItems.Add(WorkItem)
 
     AddHandler WorkItem.Click, AddressOf OnMenuItemClicked
   End Sub
 
   Private Sub RemoveAsMenuItem()
-    Dim MainMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
+    Dim RightMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
     Dim SoftkeyItem As System.Windows.Forms.MenuItem
 
-    For Each SoftkeyItem In MainMenu.MenuItems
+    For Each SoftkeyItem In RightMenu.MenuItems
       ' Items are matched by text, so only the first item with this title is removed. Exit For
       ' also stops the loop from enumerating a collection it has just changed.
       If SoftkeyItem.Text = View.PanelTitle Then
-        MainMenu.MenuItems.Remove(SoftkeyItem)
+        RightMenu.MenuItems.Remove(SoftkeyItem)
         Exit For
       End If
     Next

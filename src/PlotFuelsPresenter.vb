@@ -64,25 +64,25 @@ Public Class PlotFuelsPresenter
   End Sub
 
   Private Sub AddAsMenuItem()
-    Dim MainMenu As System.Windows.Forms.MenuItem
+    Dim RightMenu As System.Windows.Forms.MenuItem
     Dim WorkItem As System.Windows.Forms.MenuItem
 
-    MainMenu = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
+    RightMenu = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
     WorkItem = New System.Windows.Forms.MenuItem()
     WorkItem.Text = View.PanelTitle
-    MainMenu.MenuItems.Add(WorkItem)
+    RightMenu.MenuItems.Add(WorkItem)
 
     AddHandler WorkItem.Click, AddressOf OnMenuItemClicked
   End Sub
 
   Private Sub RemoveAsMenuItem()
-    Dim MainMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
+    Dim RightMenu As System.Windows.Forms.MenuItem = CType(AppController.GetUISiteByName(Constants.AppMenuItems.RightMenu), System.Windows.Forms.MenuItem)
     Dim SoftkeyItem As System.Windows.Forms.MenuItem
 
-    For Each SoftkeyItem In MainMenu.MenuItems
+    For Each SoftkeyItem In RightMenu.MenuItems
       ' Matching is by text, so the title must be unique among the right menu items.
       If SoftkeyItem.Text = View.PanelTitle Then
-        MainMenu.MenuItems.Remove(SoftkeyItem)
+        RightMenu.MenuItems.Remove(SoftkeyItem)
         Exit For
       End If
     Next
